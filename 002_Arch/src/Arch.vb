@@ -6,6 +6,8 @@ Public Enum ArchSpecialFeature
     MainCorridorY
     HotelRoom
     HospitalRoom
+    arch_shop
+    arch_effect
 End Enum
 
 Public Structure coord 
@@ -63,6 +65,14 @@ Public Enum SquareType
     SWCorner
     OutsideDoor
     ItemBlock
+    Door_Closed
+    Door_Locked
+    SeeLockedDoor
+    Hills
+    Facility_Stairs_Enter
+    Facility_Stairs_Exit
+    Facility_Stairs_EnterExit
+    City_Stairs_Enter
 End Enum
 
 Public Enum Floor
@@ -74,4 +84,26 @@ Public Enum Floor
     ''' Set apart from the 0 to 3 floors above.
     ''' </summary>
     Basement=99
+    ''' <summary>
+    ''' The cells of a dug floor, after Basement so that no storey or SquareType shares a value.
+    ''' </summary>
+    StairsUp
+    StairsDown
+    Dirt
+    Mould
+    Stone
 End Enum
+
+''' <summary>
+''' What ArchGen1 writes into GridCell.FloorType. A corridor line is a wall and a door a closed
+''' door, in the SquareType values that the game reads.
+''' </summary>
+Public Class GridCellBase
+    Public Enum CellTypes
+        Unknown = 0
+        Corridor = SquareType.Wall
+        Door = SquareType.Door_Closed
+        Room = 200
+        TwistyUpRoom
+    End Enum
+End Class

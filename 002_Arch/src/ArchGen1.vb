@@ -10,6 +10,8 @@ Public Enum Building As Integer
     SingleStoreyHouse = 1
     DoubleStoreyHouse = 2
     PoliceStation = 10
+    Barracks
+    SmallWarehouse
 End Enum
 Partial Public Class ArchGen1
     Public ReadOnly Property MaxWidth() As Integer
@@ -55,6 +57,8 @@ Partial Public Class ArchGen1
         DigBigRoom()
         CreateMainCorridor()
         CreateChildCorridors(8, 2)
+        PlaceStairs()
+        PlaceTraps()
         Return m_Level
     End Function
 

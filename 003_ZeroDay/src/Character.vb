@@ -454,17 +454,17 @@ Module Character
 		Dim stat As Skills.Stat = myskill.BonusFrom
 
 		Select Case stat
-			Case Is = Skills.Stat.charisma
+			Case Is = Skills.Stat.Cha
 				Return AbilityMod(Character.ECharisma)
-			Case Is = Skills.Stat.constitution
+			Case Is = Skills.Stat.Con
 				Return AbilityMod(Character.EConstitution)
-			Case Is = Skills.Stat.dexterity
+			Case Is = Skills.Stat.Dex
 				Return AbilityMod(Character.EDexterity)
-			Case Is = Skills.Stat.intelligence
+			Case Is = Skills.Stat.Int
 				Return AbilityMod(Character.EIntelligence)
-			Case Is = Skills.Stat.strength
+			Case Is = Skills.Stat.Str
 				Return AbilityMod(Character.EStrength)
-			Case Is = Skills.Stat.wisdom
+			Case Is = Skills.Stat.Wis
 				Return AbilityMod(Character.EWisdom)
 			Case Else
 				' An unlisted stat gives a bonus of 0.

@@ -1,4 +1,4 @@
-Module m_Items
+Public Module m_Items
     ''' <summary>
     ''' Item is a class, so the change reaches the caller even without ByRef. ByRef would only
     ''' matter if the reference itself were replaced, and this routine never does that.

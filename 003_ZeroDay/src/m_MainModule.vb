@@ -19,8 +19,12 @@ Module m_MainModule
         ' 600x1000. The console is then resized to 120 columns by 52 rows.
         Win32API.MoveWindow(hwnd.MainWindowHandle, l, w, 600, 1000, True)
 
-        Console.WindowHeight = 52
-        Console.WindowWidth = 120
+        ' A terminal under Mono cannot be resized from inside; it must already be 120x52.
+        Try
+            Console.WindowHeight = 52
+            Console.WindowWidth = 120
+        Catch ex As NotSupportedException
+        End Try
 
         'initialise things
         LogHandler.InitialiseLog()
@@ -491,7 +495,7 @@ SkipToNextTurn:
         End Select
 
         'pass the first floor of the building to build
-        m_arrLevel = CType(level.Build(building, Floor.Ground), GridCell(,,))
+        m_arrLevel = CType(level.Build(building, Floor.GroundFloor), GridCell(,,))
 
         BuildIt = True
         level = Nothing
@@ -587,16 +591,16 @@ SkipToNextTurn:
         ElseIf m_Hero.Overland Then
 
             Select Case m_OverlandMap(m_Hero.OverX, m_Hero.OverY).TerrainType
-                Case Wilderness.TerrainType.Road
+                Case OutsideMap.TerrainType.Road
                     strMessage = "A road."
-                Case Wilderness.TerrainType.Plain
+                Case OutsideMap.TerrainType.Plain
                     strMessage = "The plains."
-                Case Wilderness.TerrainType.Forest
+                Case OutsideMap.TerrainType.Forest
                     strMessage = "A dark forest."
-                Case Wilderness.TerrainType.Hills
+                Case OutsideMap.TerrainType.Hills
                     strMessage = "A hilly region."
 
-                Case Wilderness.TerrainType.Cursed
+                Case OutsideMap.TerrainType.Cursed
 
                     ' These descriptions are tied to exact overland coordinates. A Cursed or Town
                     ' square at any other position gives an empty message.
@@ -608,7 +612,7 @@ SkipToNextTurn:
                     If m_Hero.OverX = 41 And m_Hero.OverY = 8 Then strMessage = "Overgrown ruins."
                     If m_Hero.OverX = 11 And m_Hero.OverY = 5 Then strMessage = "A partially flooded tunnel."
 
-                Case Wilderness.TerrainType.Town
+                Case OutsideMap.TerrainType.Town
 
                     If m_Hero.OverX = 8 And m_Hero.OverY = 14 Then strMessage = Chr(34) & "Fincastle" & Chr(34) & ", a small town."
                     If m_Hero.OverX = 58 And m_Hero.OverY = 14 Then strMessage = Chr(34) & "Stonegate" & Chr(34) & ", a remote settlement."
@@ -618,7 +622,7 @@ SkipToNextTurn:
 
                     If m_Hero.OverX = 17 And m_Hero.OverY = 3 Then strMessage = "An abandoned village."
 
-                Case Wilderness.TerrainType.Volcano
+                Case OutsideMap.TerrainType.Volcano
                     strMessage = "The volcano."
 
                 Case Else 'other dungeons?

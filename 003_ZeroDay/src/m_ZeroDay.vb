@@ -1547,7 +1547,7 @@ Public Module m_ZeroDay
     ''' capitalises the first letter and lowercases the rest, so "the zombie's" becomes "The
     ''' zombie's". Trim removes the trailing space left when MonsterRace is empty, giving "the".
     ''' </summary>
-    Public ReadOnly Property GetCombatName(Optional ByVal upcap As Boolean = False, Optional ByVal your As Boolean = False) As String
+    Public ReadOnly Property DescribeSelf(Optional ByVal upcap As Boolean = False, Optional ByVal your As Boolean = False) As String
       Get
         Dim bolPossessive As Boolean = True
         Dim strMonsterName As String = ""
