@@ -6,6 +6,10 @@ Imports Arch
 Module m_Walking
 
     Friend Function kbDirection(ByVal strCommand As String, ByRef strMessage As String) As Boolean
+        If m_Hero.Overland Then
+            Throw New NotImplementedException("issue 7: Stairs and the overland")
+        End If
+
         Throw New NotImplementedException("issue 4: Walking, auto-walk, doors, kicking, traps and searching")
     End Function
 
