@@ -1621,8 +1621,8 @@ Public Module m_ZeroDay
         Case PotionType.Poison
           Poisoned = True
           ' This uses integer division, so with CurrentHP 9 the upper bound passed to RND.Next
-          ' is 4.
-          CurrentHP -= RND.Next(1, CurrentHP \ 2)
+          ' is 4. It is at least 1, so at 1 HP the loss is 1.
+          CurrentHP -= RND.Next(1, Max(1, CurrentHP \ 2))
           If CurrentHP <= 0 Then Dead = True
           ' PoisonDuration holds the turn number at which poisoning ends, not a count of turns.
           ' It is a Short, so TurnCount plus the roll must stay within 32767.
@@ -1978,6 +1978,7 @@ Public Module m_ZeroDay
       ECharisma = Charisma
       Name = "NPC"
       RealName = GenerateRandomName()
+      Greeting = "Thank God, you're not one of them!"
       MonsterRace = "human"
       Character = "H"
       ' 3 is Aquamarine in ColorList.
