@@ -1624,9 +1624,8 @@ Public Module m_ZeroDay
           ' is 4. It is at least 1, so at 1 HP the loss is 1.
           CurrentHP -= RND.Next(1, Max(1, CurrentHP \ 2))
           If CurrentHP <= 0 Then Dead = True
-          ' PoisonDuration holds the turn number at which poisoning ends, not a count of turns.
-          ' It is a Short, so TurnCount plus the roll must stay within 32767.
-          PoisonDuration = TurnCount + RND.Next(2, 8)
+          ' PoisonDuration is a count of turns, which CheckForPoison counts down.
+          PoisonDuration = RND.Next(2, 8)
         Case Else
       End Select
     End Sub
