@@ -16,7 +16,7 @@ Module Combat
                         sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " you savagely with their " & Attacker.AttackList(0).name & "! "
                     Else
                         If canHeroSee(Victim) Then
-                            sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " the " & Victim.DescribeSelf(False, False) & " savagely with their " & Attacker.AttackList(0).name & "! "
+                            sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " " & Victim.DescribeSelf(False, False) & " savagely with their " & Attacker.AttackList(0).name & "! "
                         End If
                     End If
 
@@ -30,7 +30,7 @@ Module Combat
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " you with their " & Attacker.AttackList(0).name & "! "
                             Else
                                 If canHeroSee(Victim) Then
-                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " the " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
+                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
                                 End If
                             End If
                         Case 2
@@ -46,7 +46,7 @@ Module Combat
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " you! "
                             Else
                                 If canHeroSee(Victim) Then
-                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " the " & Victim.DescribeSelf(False, False) & "!"
+                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " " & Victim.DescribeSelf(False, False) & "!"
                                 End If
                             End If
                     End Select
@@ -59,7 +59,7 @@ Module Combat
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " grazes you with their " & Attacker.AttackList(0).name & "! "
                             Else
                                 If canHeroSee(Victim) Then
-                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " grazes the " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
+                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " grazes " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
                                 End If
                             End If
                         Case 2
@@ -67,7 +67,7 @@ Module Combat
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " barely hits you with their " & Attacker.AttackList(0).name & "! "
                             Else
                                 If canHeroSee(Victim) Then
-                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " barely hits the " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
+                                    sDamageSuffix += Attacker.DescribeSelf(True, False) & " barely hits " & Victim.DescribeSelf(False, False) & " with their " & Attacker.AttackList(0).name & "! "
                                 End If
                             End If
                     End Select
@@ -353,6 +353,7 @@ Module Combat
                         DoDespairCheck(Attacker)
                     End If
 
+                    If Attacker Is m_Hero Then m_Hero.XP += AwardXP(Victim.CR) : m_Hero.TotalKills += 1 : UpdateXPDisplay()
                     ' The death flags are set before PlaceCorpse, which receives the victim in its
                     ' final state.
                     Victim.Dead = True
@@ -417,7 +418,7 @@ Module Combat
                 m_sRtnMessage += Attacker.DescribeSelf(True, False) & " missed you. "
             Else
                 If Attacker Is m_Hero Then
-                    m_sRtnMessage += "You missed the " & Victim.DescribeSelf(False, False) & ". "
+                    m_sRtnMessage += "You missed " & Victim.DescribeSelf(False, False) & ". "
                 Else
                     ' Misses between other creatures can be heard from range 15, farther than the
                     ' range 10 used for hits.

@@ -1,0 +1,90 @@
+''' <summary>
+''' The world's turn: creatures act, fight, die and rot.
+''' </summary>
+Public Class MonsterActionTests
+
+    ''' <summary>
+    ''' A new floor emptied of creatures, with a bare stone row 11 from x 10 to 20 and the hero at
+    ''' its west end.
+    ''' </summary>
+    Private Sub StartOnEmptyRow()
+        StartGame()
+        For Each Creature As Hero In m_arrMonster
+            m_arrLevel(Creature.LocX, Creature.LocY, 0).Monster = -1
+        Next
+        m_arrMonster.Clear()
+        For x As Integer = 10 To 20
+            m_arrLevel(x, 11, 0).FloorType = Floor.Stone
+            m_arrLevel(x, 11, 0).items = Nothing
+            m_arrLevel(x, 11, 0).itemcount = 0
+        Next
+        m_Hero.LocX = 10 : m_Hero.LocY = 11
+    End Sub
+
+    Private Function Put(ByVal Creature As Hero, ByVal x As Integer) As Hero
+        Creature.LocX = x : Creature.LocY = 11
+        m_arrMonster.Add(Creature)
+        m_arrLevel(x, 11, 0).Monster = m_arrMonster.Count - 1
+        Return Creature
+    End Function
+
+    <Fact>
+    Public Sub AZombieNextToTheHeroAttacksAndOneThatSeesHimStepsTowardsHim()
+        StartOnEmptyRow()
+        Dim Biter As Hero = Put(New ZD_Zombie, 11)
+        Dim Walker As Hero = Put(New ZD_Zombie, 14)
+        Walker.SpeedTick = Walker.Speed
+
+        Dim strMessage As String = MonsterAction("")
+
+        Assert.Same(Biter, m_Hero.Attacker)
+        Assert.Contains("The zombie", strMessage)
+        Assert.Equal(11, Biter.LocX)
+        Assert.Equal(13, Walker.LocX)
+        Assert.Equal(1, m_arrLevel(13, 11, 0).Monster)
+        Assert.Equal(-1, m_arrLevel(14, 11, 0).Monster)
+    End Sub
+
+    <Fact>
+    Public Sub AZombieTheHeroKillsLeavesACorpseFreesItsCellAndGivesXP()
+        StartOnEmptyRow()
+        Dim Zombie As Hero = Put(New ZD_Zombie, 11)
+        Zombie.NaturalArmor = 50
+        Assert.Equal("You missed the zombie. ", Attack(m_Hero, Zombie))
+
+        Zombie.NaturalArmor = 0
+        debug_MassiveDamage = True
+        Try
+            For intTry As Integer = 1 To 100
+                If Not Zombie.Dead Then Attack(m_Hero, Zombie)
+            Next
+        Finally
+            debug_MassiveDamage = False
+        End Try
+
+        Assert.True(Zombie.Dead)
+        Assert.Equal(-1, m_arrLevel(11, 11, 0).Monster)
+        Assert.Equal(1, m_arrLevel(11, 11, 0).itemcount)
+        Assert.Equal("zombie", m_arrLevel(11, 11, 0).items(0).WasMonster)
+        Assert.Equal(300, m_Hero.XP)
+        Assert.Equal(1, m_Hero.TotalKills)
+    End Sub
+
+    <Fact>
+    Public Sub AHumanThatInfectionKillsRisesAsAZombie()
+        StartOnEmptyRow()
+        Dim Human As Hero = Put(New NPC, 15)
+        Human.Infected = True
+        Human.InfectionLevel = InfectionLevels.Deadly - 1
+        Human.CurrentHP = 1
+
+        MonsterAction("")
+        Assert.True(Human.Dead)
+        Assert.Equal(1, m_arrLevel(15, 11, 0).itemcount)
+
+        DoItemRot()
+        Assert.IsType(Of ZD_Zombie)(m_arrMonster(m_arrLevel(15, 11, 0).Monster))
+        Assert.Equal(0, m_arrLevel(15, 11, 0).itemcount)
+    End Sub
+
+End Class
