@@ -44,7 +44,7 @@ Public Module OutsideMap
         End If
     End Sub
 
-    Private Sub DrawTerrain(ByVal x As Integer, ByVal y As Integer, ByVal terrain As TerrainType)
+    Friend Sub DrawTerrain(ByVal x As Integer, ByVal y As Integer, ByVal terrain As TerrainType)
         Select Case terrain
             Case TerrainType.Road
                 WriteAt(x, y, "=", ConsoleColor.DarkYellow, 0)

@@ -7,7 +7,20 @@ Module m_Walking
 
     Friend Function kbDirection(ByVal strCommand As String, ByRef strMessage As String) As Boolean
         If m_Hero.Overland Then
-            Throw New NotImplementedException("issue 7: Stairs and the overland")
+            Dim intOldX As Integer = m_Hero.OverX
+            Dim intOldY As Integer = m_Hero.OverY
+            m_Hero.Walk(CInt(strCommand))
+            ' The edge of the map stops the hero; the bump costs no turn.
+            If m_Hero.OverX < 0 Or m_Hero.OverX > OverlandMap_maxX Or m_Hero.OverY < OverlandMap_minY Or m_Hero.OverY > OverlandMap_maxY Then
+                m_Hero.OverX = intOldX
+                m_Hero.OverY = intOldY
+                strMessage = "You can go no further that way. "
+                Return False
+            End If
+            DrawTerrain(intOldX, intOldY, m_OverlandMap(intOldX, intOldY).TerrainType)
+            strMessage = WalkoverMsg()
+            DoTurnCounter()
+            Return True
         End If
 
         Throw New NotImplementedException("issue 4: Walking, auto-walk, doors, kicking, traps and searching")
