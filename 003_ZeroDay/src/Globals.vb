@@ -6,9 +6,9 @@ Public Module Globals
     ''' </summary>
     Friend m_arrMonster As New ArrayList
     ''' <summary>
-    ''' Its length matches WindowWidth, so writing it blanks a full console row.
+    ''' Written from column 1, it blanks the rest of a 120-column row without wrapping onto the next.
     ''' </summary>
-    Friend CLEARSPACE As String = Space(120)
+    Friend CLEARSPACE As String = Space(119)
 
     Friend Const MINITEMSPERLEVEL As Short = 5
     Friend Const MAXITEMSPERLEVEL As Short = 10
