@@ -82,7 +82,7 @@ Module m_MainModule
     ''' holding the previous turn's message, and any branch that does not set it hands that message
     ''' back unchanged.
     ''' </summary>
-    Private Function ProcessKeyStroke(ByVal strCommand As String, ByVal strMessage As String, ByVal strAutoWalkDirection As String, ByRef bolValid As Boolean, ByVal GameOver As Boolean) As String
+    Private Function ProcessKeyStroke(ByVal strCommand As String, ByVal strMessage As String, ByRef strAutoWalkDirection As String, ByRef bolValid As Boolean, ByVal GameOver As Boolean) As String
         'This handles all commands from the user- as far as this function
         'is concerned- if it isn't a command it is ignored and resolved when
         'the game logic takes over.
@@ -341,7 +341,7 @@ SkipToNextTurn:
             strAction = EvaluateDirection(CInt(strAutoWalkDirection))
         ElseIf m_Hero.Sleeping Then
             ' This "5" is never processed, because a sleeping hero bypasses ProcessKeyStroke below
-            ' and only advances the turn counter.
+            ' and only advances the turn counter and counts his sleep down.
             strAction = "5"
         Else
             'regular
@@ -376,6 +376,11 @@ SkipToNextTurn:
         Else
             strMessage = ""
             DoTurnCounter()
+            m_Hero.SleepDuration -= 1S
+            If m_Hero.SleepDuration = 0 Then
+                WriteAt(61, 22, "Sleeping", 0, 0, False)
+                m_Hero.Sleeping = False
+            End If
         End If
 
         ' Only a valid action lets the world advance: encounters, item rot, monster actions, LOS,
