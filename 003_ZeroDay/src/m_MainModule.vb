@@ -379,6 +379,7 @@ SkipToNextTurn:
             m_Hero.SleepDuration -= 1S
             If m_Hero.SleepDuration = 0 Then
                 WriteAt(61, 22, "Sleeping", 0, 0, False)
+                strMessage = "You wake up. "
                 m_Hero.Sleeping = False
             End If
         End If
