@@ -206,8 +206,8 @@ Module m_MainModule
                     DoTurnCounter()
                 End If
             Case "c" 'close
-                strMessage = kbClose()
-                DoTurnCounter()
+                strMessage = kbClose(bolValid)
+                If bolValid Then DoTurnCounter()
             Case "C" 'chat
                 If m_Hero.Confused Then
                     strMessage = "You attempt to speak, but can only babble. "
@@ -234,7 +234,7 @@ Module m_MainModule
                 DoTurnCounter()
             Case "o"
 
-                strMessage = kbOpen()
+                strMessage = kbOpen(bolValid)
 
                 If Not m_Hero.Overland Then
                     HeroLOS()
@@ -244,7 +244,7 @@ Module m_MainModule
                     HeroLOS()
                 End If
 
-                DoTurnCounter()
+                If bolValid Then DoTurnCounter()
 
             Case "Q"
                 If kbQuit() Then

@@ -16,8 +16,8 @@ Module m_Walking
 
     ''' <summary>
     ''' A step of the hero ("1" to "9"). A creature there is attacked. A wall, a shut door or a
-    ''' blocking item stops him and gives False, so no turn passes. A hidden trap where he lands
-    ''' springs.
+    ''' blocking item stops him and gives False, so no turn passes. A trap where he lands, hidden
+    ''' or found, springs.
     ''' </summary>
     Friend Function kbDirection(ByVal strCommand As String, ByRef strMessage As String) As Boolean
         If m_Hero.Overland Then
@@ -50,9 +50,7 @@ Module m_Walking
             m_Hero.Walk(CInt(strCommand))
             RedrawCell(m_Hero.OldLocX, m_Hero.OldLocY, z)
             strMessage = WalkoverMsg()
-            If m_arrLevel(m_Hero.LocX, m_Hero.LocY, z).TrapType > 0 And Not m_arrLevel(m_Hero.LocX, m_Hero.LocY, z).TrapDiscovered Then
-                strMessage &= SpringTrap()
-            End If
+            If m_arrLevel(m_Hero.LocX, m_Hero.LocY, z).TrapType > 0 Then strMessage &= SpringTrap()
         End If
 
         DoTurnCounter()
@@ -82,14 +80,17 @@ Module m_Walking
         Return CStr(direction)
     End Function
 
-    Friend Function kbOpen() As String
-        If m_Hero.Overland Then Return "There is no door here. "
-        Return OpenDoor(AskDirection())
+    ''' <summary>
+    ''' bolValid comes back False when there was no door to open or close, so no turn passes.
+    ''' </summary>
+    Friend Function kbOpen(ByRef bolValid As Boolean) As String
+        If m_Hero.Overland Then bolValid = False : Return "There is no door here. "
+        Return OpenDoor(AskDirection(), bolValid)
     End Function
 
-    Friend Function kbClose() As String
-        If m_Hero.Overland Then Return "There is no door here. "
-        Return CloseDoor(AskDirection())
+    Friend Function kbClose(ByRef bolValid As Boolean) As String
+        If m_Hero.Overland Then bolValid = False : Return "There is no door here. "
+        Return CloseDoor(AskDirection(), bolValid)
     End Function
 
     Friend Function kbKick() As String
@@ -100,10 +101,12 @@ Module m_Walking
     ''' <summary>
     ''' Opens the closed door next to the hero in a direction key. A locked door stays shut.
     ''' </summary>
-    Friend Function OpenDoor(ByVal strDirection As String) As String
+    Friend Function OpenDoor(ByVal strDirection As String, ByRef bolValid As Boolean) As String
         Dim x, y As Integer
+        bolValid = False
         If Not Target(strDirection, x, y) Then Return "That is not a direction. "
 
+        bolValid = True
         Select Case m_arrLevel(x, y, m_Hero.LocZ).FloorType
             Case SquareType.Door_Closed
                 m_arrLevel(x, y, m_Hero.LocZ).FloorType = SquareType.OpenDoor
@@ -114,6 +117,7 @@ Module m_Walking
             Case SquareType.OpenDoor
                 Return "This door is already open. "
         End Select
+        bolValid = False
         Return "There is no door there. "
     End Function
 
@@ -121,10 +125,12 @@ Module m_Walking
     ''' Closes the open door next to the hero in a direction key, unless a creature or an item is
     ''' in the doorway.
     ''' </summary>
-    Friend Function CloseDoor(ByVal strDirection As String) As String
+    Friend Function CloseDoor(ByVal strDirection As String, ByRef bolValid As Boolean) As String
         Dim x, y As Integer
+        bolValid = False
         If Not Target(strDirection, x, y) Then Return "That is not a direction. "
 
+        bolValid = True
         With m_arrLevel(x, y, m_Hero.LocZ)
             Select Case .FloorType
                 Case SquareType.OpenDoor
@@ -136,6 +142,7 @@ Module m_Walking
                     Return "This door is already closed. "
             End Select
         End With
+        bolValid = False
         Return "There is no door there. "
     End Function
 
@@ -184,16 +191,18 @@ Module m_Walking
     End Function
 
     ''' <summary>
-    ''' Springs the hidden trap under the hero. A sprung trap is discovered, and a discovered trap
-    ''' never springs again.
+    ''' Springs the trap under the hero. A sprung trap is discovered and keeps its kind as a
+    ''' negative TrapType, so it is still drawn but never springs again.
     ''' </summary>
     Private Function SpringTrap() As String
         Dim strMessage As String = ""
         Dim intDamage As Integer
         Dim c As coord
 
+        Dim intTrap As Integer = m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).TrapType
         m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).TrapDiscovered = True
-        Select Case m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).TrapType
+        m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).TrapType = -intTrap
+        Select Case intTrap
             Case TrapType.sleep
                 strMessage = "A cloud of gas hisses up around you. " & SleepHero()
             Case TrapType.poison

@@ -46,16 +46,22 @@ Public Class WalkingTests
         StartOnBareFloor()
         m_arrLevel(11, 10, 0).FloorType = SquareType.Door_Closed
         m_arrLevel(9, 10, 0).FloorType = SquareType.Door_Locked
-        Assert.Equal("That is not a direction. ", OpenDoor("5"))
-        OpenDoor("6")
+        Dim bolValid As Boolean
+        ' No direction, or no door there, costs no turn.
+        Assert.Equal("That is not a direction. ", OpenDoor("5", bolValid))
+        Assert.False(bolValid)
+        Assert.Equal("There is no door there. ", CloseDoor("2", bolValid))
+        Assert.False(bolValid)
+        OpenDoor("6", bolValid)
+        Assert.True(bolValid)
         Assert.Equal(SquareType.OpenDoor, CType(m_arrLevel(11, 10, 0).FloorType, SquareType))
-        OpenDoor("4")
+        OpenDoor("4", bolValid)
         Assert.Equal(SquareType.Door_Locked, CType(m_arrLevel(9, 10, 0).FloorType, SquareType))
 
         m_arrLevel(11, 10, 0).Monster = 0
-        Assert.Equal("Something is in the way. ", CloseDoor("6"))
+        Assert.Equal("Something is in the way. ", CloseDoor("6", bolValid))
         m_arrLevel(11, 10, 0).Monster = -1
-        CloseDoor("6")
+        CloseDoor("6", bolValid)
         Assert.Equal(SquareType.Door_Closed, CType(m_arrLevel(11, 10, 0).FloorType, SquareType))
     End Sub
 
@@ -104,13 +110,16 @@ Public Class WalkingTests
     End Sub
 
     <Fact>
-    Public Sub ASearchFindsAHiddenTrapNextToTheHero()
+    Public Sub ASearchFindsAHiddenTrapThatStillSprings()
         StartOnBareFloor()
         Assert.Equal("You find nothing. ", kbSearch())
         m_arrLevel(11, 11, 0).TrapType = TrapType.pit
         m_Hero.EWisdom = 60 ' d20 + 25 always finds it
         Assert.Equal("You find a trap: pit. ", kbSearch())
         Assert.True(m_arrLevel(11, 11, 0).TrapDiscovered)
+        Dim intHP As Integer = m_Hero.CurrentHP
+        kbDirection("3", "")
+        Assert.True(m_Hero.CurrentHP < intHP)
     End Sub
 
 End Class
