@@ -233,36 +233,14 @@ Module m_ItemCommands
     End Sub
 
     Friend Function kbChat() As String
-        Dim x As Integer = m_Hero.LocX
-        Dim y As Integer = m_Hero.LocY
-        Dim strDirection As String
+        Dim x, y As Integer
         Dim intMonster As Integer
         Dim creature As Hero
 
         If m_Hero.Overland Then Return "There is nobody here to talk to. "
+        If Not Target(AskDirection(), x, y) Then Return "That is not a direction. "
 
-        ' The direction is asked the way the auto-walk key asks it.
-        WriteAt(1, 0, CLEARSPACE, ConsoleColor.White, ConsoleColor.Black, False)
-        MessageHandler("Please select a direction: (1-9)", 0, ConsoleColor.White)
-        Console.CursorLeft = 34
-        Console.CursorTop = 0
-        Console.CursorVisible = True
-        strDirection = Console.ReadKey().KeyChar.ToString
-        Console.CursorVisible = False
-
-        ' Keypad directions: 7 8 9 above the hero, 1 2 3 below.
-        Select Case strDirection
-            Case "1", "4", "7" : x -= 1
-            Case "3", "6", "9" : x += 1
-            Case "2", "5", "8"
-            Case Else : Return "That is not a direction. "
-        End Select
-        Select Case strDirection
-            Case "7", "8", "9" : y -= 1
-            Case "1", "2", "3" : y += 1
-        End Select
-
-        intMonster = m_arrLevel(CheckBoundsX(x), CheckBoundsY(y), m_Hero.LocZ).Monster
+        intMonster = m_arrLevel(x, y, m_Hero.LocZ).Monster
         If intMonster = -1 Then Return "There is nobody there. "
         creature = CType(m_arrMonster(intMonster), Hero)
 

@@ -51,21 +51,19 @@ Module m_Stairs
     ''' down, or on its stairs up where it has none.
     ''' </summary>
     Friend Sub DoStairs(ByVal direction As Integer)
-        If direction = 2 And m_Hero.Overland Then
+        If direction = 2 Then
             NewFloor()
             m_Hero.LocX = m_stairsUp.x
             m_Hero.LocY = m_stairsUp.y
-            m_Hero.LocZ = 0
-            m_Hero.Overland = False
-            m_Hero.CurrentLevel = 0
-            RedrawDisplay()
-        ElseIf direction = 2 Then
-            NewFloor()
-            m_Hero.LocX = m_stairsUp.x
-            m_Hero.LocY = m_stairsUp.y
-            m_Hero.CurrentLevel += 1
-            m_Hero.DeepestLevel = Math.Max(m_Hero.DeepestLevel, m_Hero.CurrentLevel)
-            m_Hero.TurnCountAtDungeonLevelChange = m_Hero.TurnCount
+            If m_Hero.Overland Then
+                m_Hero.LocZ = 0
+                m_Hero.Overland = False
+                m_Hero.CurrentLevel = 0
+            Else
+                m_Hero.CurrentLevel += 1
+                m_Hero.DeepestLevel = Math.Max(m_Hero.DeepestLevel, m_Hero.CurrentLevel)
+                m_Hero.TurnCountAtDungeonLevelChange = m_Hero.TurnCount
+            End If
             RedrawDisplay()
         ElseIf m_Hero.CurrentLevel = 0 Then
             m_Hero.Overland = True

@@ -295,7 +295,7 @@ Module m_Walking
     ''' Asks for a direction in the message line, as the auto-walk command does, and gives the
     ''' key pressed.
     ''' </summary>
-    Private Function AskDirection() As String
+    Friend Function AskDirection() As String
         WriteAt(1, 0, CLEARSPACE, ConsoleColor.White, ConsoleColor.Black, False) 'clear top line
         MessageHandler("Please select a direction: (1-9)", 0, ConsoleColor.White)
         Console.CursorLeft = 34
@@ -310,7 +310,7 @@ Module m_Walking
     ''' The cell next to the hero for a direction key "1" to "9" other than "5". False for any
     ''' other key.
     ''' </summary>
-    Private Function Target(ByVal strDirection As String, ByRef x As Integer, ByRef y As Integer) As Boolean
+    Friend Function Target(ByVal strDirection As String, ByRef x As Integer, ByRef y As Integer) As Boolean
         If Len(strDirection) <> 1 OrElse InStr("12346789", strDirection) = 0 Then Return False
         Neighbour(CInt(strDirection), x, y)
         Return True
