@@ -33,7 +33,7 @@ Public Class MonsterActionTests
         StartOnEmptyRow()
         Dim Biter As Hero = Put(New ZD_Zombie, 11)
         Dim Walker As Hero = Put(New ZD_Zombie, 14)
-        Walker.SpeedTick = Walker.Speed
+        Walker.Speed = 1 : Walker.SpeedTick = 1
 
         Dim strMessage As String = MonsterAction("")
 
