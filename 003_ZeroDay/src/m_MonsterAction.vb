@@ -114,31 +114,16 @@ Module m_MonsterAction
 
         m_arrLevel(Monster.OldLocX, Monster.OldLocY, intZ).Monster = -1
         m_arrLevel(Monster.LocX, Monster.LocY, intZ).Monster = intMID
-        With m_arrLevel(Monster.OldLocX, Monster.OldLocY, intZ)
-            If .InLoS Then
-                FixFloor(Monster.OldLocX, Monster.OldLocY, intZ, False)
-                If .itemcount > 0 Then WriteAt(Monster.OldLocX, Monster.OldLocY, .items(0).Symbol, .items(0).Color, 0, False)
-            End If
-        End With
+        If m_arrLevel(Monster.OldLocX, Monster.OldLocY, intZ).InLoS Then RedrawCell(Monster.OldLocX, Monster.OldLocY, intZ)
     End Sub
 
     ''' <summary>
-    ''' Floor, stairs or an open door, with no creature, hero or blocking item on it.
+    ''' Where the hero could step (floor, stairs or an open door with no blocking item), with no
+    ''' creature and not the hero's own cell.
     ''' </summary>
     Private Function isFreeCell(ByVal x As Integer, ByVal y As Integer, ByVal z As Integer) As Boolean
         If x <> CheckBoundsX(x) Or y <> CheckBoundsY(y) Then Return False
-        With m_arrLevel(x, y, z)
-            Select Case .FloorType
-                Case Floor.Dirt, Floor.Mould, Floor.Stone, Floor.StairsUp, Floor.StairsDown, SquareType.OpenDoor
-                Case Else
-                    Return False
-            End Select
-            If .Monster <> -1 Or (x = m_Hero.LocX And y = m_Hero.LocY) Then Return False
-            For intItem As Integer = 0 To .itemcount - 1
-                If .items(intItem).IsBlock Then Return False
-            Next
-        End With
-        Return True
+        Return InTheWay(x, y, z) = "" And m_arrLevel(x, y, z).Monster = -1 And Not (x = m_Hero.LocX And y = m_Hero.LocY)
     End Function
 
     ''' <summary>

@@ -263,7 +263,7 @@ Module m_Walking
     ''' What stops a step into (x, y, z), as a message, or "" when the hero may step there.
     ''' Creatures are not counted here.
     ''' </summary>
-    Private Function InTheWay(ByVal x As Integer, ByVal y As Integer, ByVal z As Integer) As String
+    Friend Function InTheWay(ByVal x As Integer, ByVal y As Integer, ByVal z As Integer) As String
         With m_arrLevel(x, y, z)
             Select Case .FloorType
                 Case SquareType.Door_Closed
@@ -283,7 +283,7 @@ Module m_Walking
     ''' <summary>
     ''' Redraws a cell that holds no creature: its first item, or else its floor.
     ''' </summary>
-    Private Sub RedrawCell(ByVal x As Integer, ByVal y As Integer, ByVal z As Integer)
+    Friend Sub RedrawCell(ByVal x As Integer, ByVal y As Integer, ByVal z As Integer)
         If m_arrLevel(x, y, z).itemcount > 0 Then
             WriteAt(x, y, m_arrLevel(x, y, z).items(0).Symbol, m_arrLevel(x, y, z).items(0).Color, 0, False)
         Else
