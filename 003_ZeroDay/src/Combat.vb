@@ -321,6 +321,7 @@ Module Combat
                     m_sRtnMessage += " You have died."
                     ' KilledBy records the attacker's race, not the attacker object.
                     m_Hero.KilledBy = Attacker.MonsterRace
+                    m_Hero.Dead = True
                 Else
                     ' The dead monster is cleared from its map cell before the corpse is placed,
                     ' which frees the cell.

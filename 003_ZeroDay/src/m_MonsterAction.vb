@@ -20,6 +20,8 @@ Module m_MonsterAction
         Next
 
         For i As Integer = 0 To m_arrMonster.Count - 1
+            ' A dead hero ends the world's turn, as it ends the game.
+            If m_Hero.Dead Then Exit For
             Monster = CType(m_arrMonster(i), Hero)
             If Monster.Dead Then Continue For
 

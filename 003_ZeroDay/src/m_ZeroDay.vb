@@ -2116,6 +2116,7 @@ Public Module m_ZeroDay
         Dexterity = monDet.Dexterity
         EDexterity = Dexterity
         Constitution = monDet.Constitution
+        EConstitution = Constitution
         Charisma = monDet.Charisma
         ECharisma = Charisma
         Sociality = Dice.D100 + AbilityMod(ECharisma) + monDet.Sociality

@@ -49,6 +49,8 @@ Public Class MonsterActionTests
     Public Sub AZombieTheHeroKillsLeavesACorpseFreesItsCellAndGivesXP()
         StartOnEmptyRow()
         Dim Zombie As Hero = Put(New ZD_Zombie, 11)
+        ' d12 less one, with Constitution 14's +2 twice: a zombie is born alive.
+        Assert.InRange(Zombie.CurrentHP, 5, 15)
         Zombie.NaturalArmor = 50
         Assert.Equal("You missed the zombie. ", Attack(m_Hero, Zombie))
 
@@ -68,6 +70,20 @@ Public Class MonsterActionTests
         Assert.Equal("zombie", m_arrLevel(11, 11, 0).items(0).WasMonster)
         Assert.Equal(300, m_Hero.XP)
         Assert.Equal(1, m_Hero.TotalKills)
+    End Sub
+
+    <Fact>
+    Public Sub AZombieThatKillsTheHeroEndsTheGame()
+        StartOnEmptyRow()
+        Dim Zombie As Hero = Put(New ZD_Zombie, 11)
+        m_Hero.CurrentHP = 1
+        For intTry As Integer = 1 To 100
+            If Not m_Hero.Dead Then MonsterAction("")
+        Next
+
+        Assert.True(m_Hero.Dead)
+        Assert.True(m_Hero.CurrentHP <= 0)
+        Assert.Equal("zombie", m_Hero.KilledBy)
     End Sub
 
     <Fact>
