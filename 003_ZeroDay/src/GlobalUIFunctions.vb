@@ -226,8 +226,9 @@ Module GlobalUIFunctions
 
             ' Handle the keypress
             Select Case k.KeyChar.ToString
-                ' Enter arrives as a carriage return and counts as Restart.
-                Case vbCr
+                ' Enter arrives as a carriage return, or as a line feed under Mono, and counts as
+                ' Restart.
+                Case vbCr, vbLf
                     WriteAt(1, 0, CLEARSPACE)
                     blnContinue = True
                     blnRestart = True

@@ -38,7 +38,7 @@ Public Module m_Items
         Private intMarketValue As Short
         Private intACBonus As Short
         Private intAtkBonus As Short
-        Private intDeterioration As Short
+        Private intDeterioration As Integer
 
         Private strWasMonster As String
         Private intOldMaxHP As Integer
@@ -179,11 +179,11 @@ Public Module m_Items
         ''' <summary>
         ''' Separate from Quality. DoItemFatigue lowers Quality and leaves this field untouched.
         ''' </summary>
-        Public Property Deterioration() As Short
+        Public Property Deterioration() As Integer
             Get
                 Return intDeterioration
             End Get
-            Set(ByVal Value As Short)
+            Set(ByVal Value As Integer)
                 intDeterioration = Value
             End Set
         End Property

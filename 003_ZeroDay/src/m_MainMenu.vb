@@ -11,7 +11,7 @@ Module m_MainMenu
 
         Do
             Select Case Console.ReadKey(True).KeyChar.ToString
-                Case "n", "N", vbCr
+                Case "n", "N", vbCr, vbLf
                     NewGame()
                     Exit Do
                 Case "q", "Q"

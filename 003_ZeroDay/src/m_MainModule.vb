@@ -108,7 +108,7 @@ Module m_MainModule
                     'get input
                     Dim keyinfo As ConsoleKeyInfo
                     keyinfo = Console.ReadKey()
-                    strAutoWalkDirection = keyinfo.KeyChar.ToString 'get auto-walk direction
+                    strAutoWalkDirection = If(keyinfo.KeyChar = Chr(0), keyinfo.Key.ToString, keyinfo.KeyChar.ToString) 'get auto-walk direction, arrows by their Key name as in MainLoop
 
                     While complete = False
 

@@ -59,13 +59,14 @@ Module m_Walking
 
     ''' <summary>
     ''' The key of the next auto-walk step in a direction. The walk stops, giving "", when that
-    ''' step is blocked, a creature is in sight, or the hero stands on items or stairs.
+    ''' step is blocked or is 5 (no direction), a creature is in sight, or the hero stands on items
+    ''' or stairs.
     ''' </summary>
     Friend Function EvaluateDirection(ByVal direction As Integer) As String
         Dim x, y As Integer
         Neighbour(direction, x, y)
 
-        Dim bolStop As Boolean = InTheWay(x, y, m_Hero.LocZ) <> "" Or m_arrLevel(x, y, m_Hero.LocZ).Monster > -1
+        Dim bolStop As Boolean = direction = 5 Or InTheWay(x, y, m_Hero.LocZ) <> "" Or m_arrLevel(x, y, m_Hero.LocZ).Monster > -1
         With m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ)
             If .itemcount > 0 Or .FloorType = Floor.StairsUp Or .FloorType = Floor.StairsDown Then bolStop = True
         End With

@@ -95,6 +95,11 @@ Public Class WalkingTests
         Assert.True(m_Hero.AutoWalk)
         Assert.Equal("", EvaluateDirection(6))
         Assert.False(m_Hero.AutoWalk)
+
+        ' 5 is no direction: the walk ends at once.
+        m_Hero.AutoWalk = True
+        Assert.Equal("", EvaluateDirection(5))
+        Assert.False(m_Hero.AutoWalk)
     End Sub
 
     <Fact>
