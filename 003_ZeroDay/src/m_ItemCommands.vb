@@ -233,12 +233,19 @@ Module m_ItemCommands
     End Sub
 
     Friend Function kbChat() As String
+        If m_Hero.Overland Then Return "There is nobody here to talk to. "
+        Return ChatWith(AskDirection())
+    End Function
+
+    ''' <summary>
+    ''' What the creature next to the hero in a direction key answers.
+    ''' </summary>
+    Friend Function ChatWith(ByVal strDirection As String) As String
         Dim x, y As Integer
         Dim intMonster As Integer
         Dim creature As Hero
 
-        If m_Hero.Overland Then Return "There is nobody here to talk to. "
-        If Not Target(AskDirection(), x, y) Then Return "That is not a direction. "
+        If Not Target(strDirection, x, y) Then Return "That is not a direction. "
 
         intMonster = m_arrLevel(x, y, m_Hero.LocZ).Monster
         If intMonster = -1 Then Return "There is nobody there. "

@@ -87,6 +87,34 @@ Public Class MonsterActionTests
     End Sub
 
     <Fact>
+    Public Sub ASurvivorMetFirstGivesHisNameAndIsThenKnownByIt()
+        StartOnEmptyRow()
+        Dim Survivor As NPC = CType(Put(New NPC, 11), NPC)
+        Assert.Equal("The human says: ""Thank God, you're not one of them! I'm " & Survivor.RealName & "."" ", ChatWith("6"))
+        Assert.StartsWith(Survivor.RealName & " says: ", ChatWith("6"))
+        Assert.Equal("There is nobody there. ", ChatWith("4"))
+    End Sub
+
+    <Fact>
+    Public Sub FirstAidDressesAWoundUpToTheMaximumAndSpotNamesACreatureInSight()
+        StartOnEmptyRow()
+        Dim FirstAid As Skills.Skill = m_Hero.Skills.Cast(Of Skills.Skill).First(Function(mySkill) mySkill.Name = "First Aid")
+        Assert.Equal("You have no wounds to treat. ", UseSkill(FirstAid))
+        ' A d4 on one lost HP: the dressing stops at the maximum.
+        For intWound As Integer = 1 To 10
+            m_Hero.CurrentHP = m_Hero.HP - 1
+            For intTry As Integer = 1 To 100
+                If m_Hero.CurrentHP < m_Hero.HP Then UseSkill(FirstAid)
+            Next
+            Assert.Equal(m_Hero.HP, m_Hero.CurrentHP)
+        Next
+
+        Put(New ZD_Zombie, 13)
+        HeroLOS()
+        Assert.Equal("You spot a zombie. ", UseSkill(New Skills.Spot))
+    End Sub
+
+    <Fact>
     Public Sub AHumanThatInfectionKillsRisesAsAZombie()
         StartOnEmptyRow()
         Dim Human As Hero = Put(New NPC, 15)
