@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' The level-up, as MainLoop calls it after each valid turn. Its More prompt waits for Space,
 ''' which a test host with no terminal can never give, so the game is played in a tmux terminal
@@ -33,8 +31,11 @@ Public Class LevelUpTests
         Throw New TimeoutException("No """ & strText & """ on the screen:" & vbLf & strScreen)
     End Function
 
+    ''' <summary>
+    ''' The number that follows strLabel (a pattern) in the stats panel.
+    ''' </summary>
     Private Function Panel(ByVal strScreen As String, ByVal strLabel As String) As Integer
-        Return CInt(Regex.Match(strScreen, strLabel & ": ?([-+]?\d+)").Groups(1).Value)
+        Return CInt(Regex.Match(strScreen, strLabel & "([-+]?\d+)").Groups(1).Value)
     End Function
 
     <Fact>
@@ -52,8 +53,8 @@ Public Class LevelUpTests
             Press("Enter", "n) New game")
             Press("n", "Level: 1")
             Dim strScreen As String = Press("%", "Zombies are ignoring you.", True)
-            Dim intMaxHP As Integer = CInt(Regex.Match(strScreen, "HP: -?\d+/(\d+)").Groups(1).Value)
-            Assert.Equal(0, Panel(strScreen, "Atk Bonus"))
+            Dim intMaxHP As Integer = Panel(strScreen, "HP: -?\d+/")
+            Assert.Equal(0, Panel(strScreen, "Atk Bonus: "))
 
             ' The debug key '^' gives 500 XP a turn; level 2 is at 1000, 3 at 3000 and 4 at 6000.
             Press("^", "XP: 500", True)
@@ -73,8 +74,8 @@ Public Class LevelUpTests
             strScreen = Press("1", "Str: 9")
 
             ' Each level adds d10 less one for Constitution 8, so three of them raise the maximum.
-            Assert.True(CInt(Regex.Match(strScreen, "HP: -?\d+/(\d+)").Groups(1).Value) > intMaxHP, strScreen)
-            Assert.Equal(3 - 1, Panel(strScreen, "Atk Bonus"))
+            Assert.True(Panel(strScreen, "HP: -?\d+/") > intMaxHP, strScreen)
+            Assert.Equal(3 - 1, Panel(strScreen, "Atk Bonus: "))
         Finally
             Tmux("kill-session -t", strSession)
         End Try

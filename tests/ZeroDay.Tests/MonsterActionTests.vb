@@ -75,7 +75,7 @@ Public Class MonsterActionTests
     <Fact>
     Public Sub AZombieThatKillsTheHeroEndsTheGame()
         StartOnEmptyRow()
-        Dim Zombie As Hero = Put(New ZD_Zombie, 11)
+        Put(New ZD_Zombie, 11)
         m_Hero.CurrentHP = 1
         For intTry As Integer = 1 To 100
             If Not m_Hero.Dead Then MonsterAction("")
