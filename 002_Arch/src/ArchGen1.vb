@@ -150,12 +150,13 @@ Partial Public Class ArchGen1
                 PreSubtract = -width
                 PostAdd = width
                 PreSubtractB = 0
-                PostAddB = length
+                ' North runs up the grid, towards lower rows.
+                PostAddB = If(direction = Heading.North, -length, length)
                 'vars that depend on opposite axes
                 subWidthFrom = start_x
-                subWidthTo = start_y + length
+                subWidthTo = start_y + PostAddB
                 widthStep = 1
-                lengthStep = 1
+                lengthStep = If(direction = Heading.North, -1, 1)
                 ' For North/South the width axis is x, so cells are indexed (w, l); otherwise the
                 ' axes swap to (l, w).
                 runsWEST = True
@@ -168,12 +169,13 @@ Partial Public Class ArchGen1
                 PreSubtract = -width
                 PostAdd = width
                 PreSubtractB = 0
-                PostAddB = length
+                ' West runs towards lower columns.
+                PostAddB = If(direction = Heading.West, -length, length)
                 'vars that depend on opposite axes
-                subWidthFrom = start_x + length
+                subWidthFrom = start_x + PostAddB
                 subWidthTo = start_y
                 widthStep = 1
-                lengthStep = 1
+                lengthStep = If(direction = Heading.West, -1, 1)
         End Select
 
         For w = FromPoint + PreSubtract To FromPoint + PostAdd Step widthStep
@@ -261,6 +263,8 @@ Partial Public Class ArchGen1
         For Each d As coord In doorsToDo
 
             doorway = d
+            lineOfDoors = False
+            lineOfDoorsY = False
 
             'Check for Doorways of which there is a doorway to the left+right or up+down, but not both
 

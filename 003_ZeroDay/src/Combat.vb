@@ -24,7 +24,7 @@ Module Combat
                     ' for the middle band, 15 for the lowest.
                     sDamageSuffix += InfectCharacter(Victim, 25)
                 Case Is > (maxDamage * 0.5)
-                    Select Case m_RandomTables.RND.Next(1, 3)
+                    Select Case m_RandomTables.RND.Next(1, 4)
                         Case 1
                             If Victim Is m_Hero Then
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " " & Attacker.AttackList(0).Verb & " you with their " & Attacker.AttackList(0).name & "! "
@@ -53,7 +53,7 @@ Module Combat
 
                     sDamageSuffix += InfectCharacter(Victim, 20)
                 Case Else
-                    Select Case m_RandomTables.RND.Next(1, 2)
+                    Select Case m_RandomTables.RND.Next(1, 3)
                         Case 1
                             If Victim Is m_Hero Then
                                 sDamageSuffix += Attacker.DescribeSelf(True, False) & " grazes you with their " & Attacker.AttackList(0).name & "! "
@@ -330,14 +330,15 @@ Module Combat
                         m_sRtnMessage += Victim.DescribeSelf(True, False) & " dies. "
                     End If
 
-                    ' A dead victim releases its hold on both sides, and the attacker is also
-                    ' cleared. This assumes GrapplePartner is set whenever GrappleState is not
-                    ' None.
+                    ' A dead victim releases its hold on both sides, and the attacker's hold is also
+                    ' released on both sides. This assumes GrapplePartner is set whenever
+                    ' GrappleState is not None.
                     If Victim.GrappleState <> GrappleState.None Then
                         Victim.GrappleState = GrappleState.None
                         Victim.GrapplePartner.GrappleState = GrappleState.None
                         Victim.GrapplePartner.GrapplePartner = Nothing
                         Victim.GrapplePartner = Nothing
+                        If Attacker.GrapplePartner IsNot Nothing Then Attacker.GrapplePartner.GrappleState = GrappleState.None : Attacker.GrapplePartner.GrapplePartner = Nothing
                         Attacker.GrappleState = GrappleState.None
                         Attacker.GrapplePartner = Nothing
                     End If
@@ -370,7 +371,7 @@ Module Combat
                         For iX = Victim.LocX - 1 To Victim.LocX + 1
                             For iY = Victim.LocY - 1 To Victim.LocY + 1
                                 If m_arrLevel(iX, iY, m_Hero.LocZ).Monster > -1 Then
-                                    If Victim.LocX <> iX And Victim.LocY <> iY Then
+                                    If Not (Victim.LocX = iX And Victim.LocY = iY) Then
                                         ' iAttack is no longer needed for the roll, so it is
                                         ' reused here to hold the neighbouring monster's index.
                                         iAttack = m_arrLevel(iX, iY, m_Hero.LocZ).Monster
@@ -386,9 +387,9 @@ Module Combat
             End If
         Else
 
-            ' A miss against a Grappled victim is reported as a failed bite and returns early, so
-            ' the generic miss text below never appears alongside it.
-            If Victim.GrappleState = GrappleState.Grappled Then
+            ' A zombie's miss against a Grappled victim is reported as a failed bite and returns
+            ' early, so the generic miss text below never appears alongside it.
+            If Victim.GrappleState = GrappleState.Grappled And Attacker.MonsterRace = "zombie" Then
                 If Attacker.GrapplePartner Is Victim Then
                     'Monster is grappling victim
                     If Victim Is m_Hero Then

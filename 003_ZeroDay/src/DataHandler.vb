@@ -103,7 +103,7 @@ Public Module DataHandler
         Dim myTextReader As TextReader = Nothing
         Dim Success As Boolean = True
         ' Only opening the list file is guarded here. A listed file that is missing or malformed
-        ' still throws from the loop below.
+        ' still throws from the loop below, after the list file is closed.
         Try 'Attempt to open the file
             myTextReader = My.Computer.FileSystem.OpenTextFileReader(DataPath & "lists\furniture.zdl")
         Catch
@@ -113,39 +113,42 @@ Public Module DataHandler
         If Success = True Then
             'load the listed files
             Dim STR As String = myTextReader.ReadLine
-            While STR IsNot Nothing
-                Dim fur As New Furniture
-                Dim doc As New Xml.XmlDocument
-                doc.Load(DataPath & STR)
-                Dim xn As Xml.XmlNode = doc.SelectSingleNode("/zeroday_datafile/item")
-                'read the item's data from the file
-                For Each xmlItem As Xml.XmlNode In xn.ChildNodes
-                    Dim tstr As String = xmlItem.InnerText
-                    With fur
-                        ' Unknown element names are ignored, and a missing element leaves that
-                        ' field at its default.
-                        Select Case xmlItem.Name
-                            Case "name"
-                                .Name = tstr
-                            Case "colour"
-                                ' SaveFurniture writes colour as integer text and booleans through
-                                ' CStr, which these conversions read back.
-                                .Color = CShort(tstr)
-                            Case "symbol"
-                                .Symbol = tstr
-                            Case "walkover_text"
-                                .Walkover = tstr
-                            Case "isfurniture"
-                                .IsFurniture = CBool(tstr)
-                            Case "isblock"
-                                .IsBlock = CBool(tstr)
-                        End Select
-                    End With
-                Next
-                FurnitureList.Add(fur)
-                STR = myTextReader.ReadLine
-            End While
-            myTextReader.Close()
+            Try
+                While STR IsNot Nothing
+                    Dim fur As New Furniture
+                    Dim doc As New Xml.XmlDocument
+                    doc.Load(DataPath & STR)
+                    Dim xn As Xml.XmlNode = doc.SelectSingleNode("/zeroday_datafile/item")
+                    'read the item's data from the file
+                    For Each xmlItem As Xml.XmlNode In xn.ChildNodes
+                        Dim tstr As String = xmlItem.InnerText
+                        With fur
+                            ' Unknown element names are ignored, and a missing element leaves that
+                            ' field at its default.
+                            Select Case xmlItem.Name
+                                Case "name"
+                                    .Name = tstr
+                                Case "colour"
+                                    ' SaveFurniture writes colour as integer text and booleans through
+                                    ' CStr, which these conversions read back.
+                                    .Color = CShort(tstr)
+                                Case "symbol"
+                                    .Symbol = tstr
+                                Case "walkover_text"
+                                    .Walkover = tstr
+                                Case "isfurniture"
+                                    .IsFurniture = CBool(tstr)
+                                Case "isblock"
+                                    .IsBlock = CBool(tstr)
+                            End Select
+                        End With
+                    Next
+                    FurnitureList.Add(fur)
+                    STR = myTextReader.ReadLine
+                End While
+            Finally
+                myTextReader.Close()
+            End Try
         End If
     End Sub
     Public Sub LoadFurnitureSets()
@@ -161,15 +164,18 @@ Public Module DataHandler
         If Success = True Then
             'load the listed files
             Dim STR As String = myTextReader.ReadLine
-            While STR IsNot Nothing
-                Dim fur As New FurnitureSet
-                ' Each listed file is compiled by the scripting engine, and its result replaces
-                ' the FurnitureSet made on the line above.
-                fur = ScriptingEngine.Compile_FurnitureSet(DataPath & STR)
-                FurnitureSetList.Add(fur)
-                STR = myTextReader.ReadLine
-            End While
-            myTextReader.Close()
+            Try
+                While STR IsNot Nothing
+                    Dim fur As New FurnitureSet
+                    ' Each listed file is compiled by the scripting engine, and its result replaces
+                    ' the FurnitureSet made on the line above.
+                    fur = ScriptingEngine.Compile_FurnitureSet(DataPath & STR)
+                    FurnitureSetList.Add(fur)
+                    STR = myTextReader.ReadLine
+                End While
+            Finally
+                myTextReader.Close()
+            End Try
         End If
     End Sub
     Public Sub LoadMonsters()
@@ -185,14 +191,17 @@ Public Module DataHandler
         If Success = True Then
             'load the listed files
             Dim STR As String = myTextReader.ReadLine
-            While STR IsNot Nothing
-                ' One hero per listed file. Load order is kept, and GetMonster relies on it when
-                ' two entries share a race.
-                Dim mosnter As Hero = new_LoadHero(DataPath & STR)
-                Monsters.Add(mosnter)
-                STR = myTextReader.ReadLine
-            End While
-            myTextReader.Close()
+            Try
+                While STR IsNot Nothing
+                    ' One hero per listed file. Load order is kept, and GetMonster relies on it when
+                    ' two entries share a race.
+                    Dim mosnter As Hero = new_LoadHero(DataPath & STR)
+                    Monsters.Add(mosnter)
+                    STR = myTextReader.ReadLine
+                End While
+            Finally
+                myTextReader.Close()
+            End Try
         End If
     End Sub
     ''' <summary>
@@ -253,8 +262,11 @@ Public Module DataHandler
         Dim MySerializer As New XmlSerializer(GetType(struct_Globals))
         Dim mGlobals As New struct_Globals
         Dim MyReader As New StreamReader(Filepath)
-        mGlobals = CType(MySerializer.Deserialize(MyReader), struct_Globals)
-        MyReader.Close()
+        Try
+            mGlobals = CType(MySerializer.Deserialize(MyReader), struct_Globals)
+        Finally
+            MyReader.Close()
+        End Try
         Globals.EatSpeed = mGlobals.EatSpeed
         Globals.DeteriorationSpeed = mGlobals.DeteriorationSpeed
         Globals.InfectionSpeed_Alive = mGlobals.InfectionSpeed_Alive
@@ -378,9 +390,9 @@ Public Module DataHandler
         Dim doc As New Xml.XmlDocument
         doc.Load(filepath)
         ' A derived hero is written with its own type in xsi:type. Setting it to Hero makes
-        ' new_LoadHero read it back as the base Hero type. The root must carry that attribute.
+        ' new_LoadHero read it back as the base Hero type. A base Hero carries no such attribute.
         Dim xn As Xml.XmlNode = doc.SelectSingleNode("Hero")
-        xn.Attributes("xsi:type").InnerText = "Hero"
+        If xn.Attributes("xsi:type") IsNot Nothing Then xn.Attributes("xsi:type").InnerText = "Hero"
         doc.Save(filepath)
         ' Result is always "success". A failure surfaces as an exception, not as a returned value.
         Return Result
@@ -392,8 +404,11 @@ Public Module DataHandler
         ' is loaded.
         Dim MySerializer As New XmlSerializer(GetType(Hero), ItemTypes)
         Dim MyReader As New StreamReader(filepath)
-        Hero = CType(MySerializer.Deserialize(MyReader), Hero)
-        MyReader.Close()
+        Try
+            Hero = CType(MySerializer.Deserialize(MyReader), Hero)
+        Finally
+            MyReader.Close()
+        End Try
         Return Hero
     End Function
 End Module

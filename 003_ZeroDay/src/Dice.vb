@@ -18,28 +18,28 @@ Module Dice
 #Region "Dice Rolling"
     ''' <summary>
     ''' DebuggerStepThrough keeps the debugger from stepping into these one-line rolls. Each takes
-    ''' its result from the shared RND.
+    ''' its result from the shared RND, whose upper bound is excluded, so each asks for one past its top face.
     ''' </summary>
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D100() As Integer
-        Return RND.Next(1, 100)
+        Return RND.Next(1, 101)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D20() As Integer
-        Return RND.Next(1, 20)
+        Return RND.Next(1, 21)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D12() As Integer
-        Return RND.Next(1, 12)
+        Return RND.Next(1, 13)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D10() As Integer
-        Return RND.Next(1, 10)
+        Return RND.Next(1, 11)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D8() As Integer
-        Return RND.Next(1, 8)
+        Return RND.Next(1, 9)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D6() As Integer
-        Return RND.Next(1, 6)
+        Return RND.Next(1, 7)
     End Function
     <System.Diagnostics.DebuggerStepThrough()> Friend Function D4() As Integer
-        Return RND.Next(1, 4)
+        Return RND.Next(1, 5)
     End Function
 #End Region
 End Module

@@ -28,6 +28,8 @@ Public Module ErrorHandler
                     e_Data.eDesc = "The data in this file is corrupted. Please download again and reinstall."
                 Case ErrorTypes.FileNotFound
                     e_Data.eDesc = "This file could not be found."
+                Case ErrorTypes.ObjectMissing
+                    e_Data.eDesc = "This object could not be found."
             End Select
         End If
         Errors.Add(e_Data)

@@ -112,10 +112,12 @@ Module GlobalUIFunctions
                     sb.Append(" ")                                                                      ' Separate words with a space
                     intWordLoopFinalValue = j
                 Else
+                    ' A word that overflows row two is not shown yet, so the last word shown is the one
+                    ' before it. Coming straight from a row one that held every word, j was shown.
+                    intWordLoopFinalValue = j - intWordCount
                     intWordCount = 0                                                                    ' Set the Word Counter back to 0
-                    intWordLoopFinalValue = j
                     ' Set the row one final index so that we start back on this word for the next line of text.
-                    intRowOneFinalIndex = intWordLoopFinalValue
+                    intRowOneFinalIndex = j
                     Exit For
 
                 End If
@@ -127,9 +129,8 @@ Module GlobalUIFunctions
             ' The prompt appears only while words remain; the last screenful is left without a
             ' pause.
             If intWordLoopFinalValue < intArrayBound Then
-                ' More keeps its default row of 1, so the prompt sits beside row two only when
-                ' StartY is 0.
-                More(1 + sb.Length + 1)
+                ' The prompt sits beside row two.
+                More(1 + sb.Length + 1, StartY + 1)
                 sb.Remove(0, sb.Length)                                                                     ' Clear the StringBuilder to accomodate the next word
             End If
 

@@ -68,9 +68,10 @@ Public Class Interpreter
                         End Try
                         If NewFurniture Is Nothing Then
                             ErrorHandler.AddError(Fields(1), "", ErrorHandler.ErrorTypes.ObjectMissing)
+                        Else
+                            NewFurniture.Symbol = Fields(0)
+                            FurnitureList.Add(NewFurniture)
                         End If
-                        NewFurniture.Symbol = NewFurniture.Symbol
-                        FurnitureList.Add(NewFurniture)
                     End If
                 ElseIf FoundSetData Then
                     If ReadLine = "end set" Then
@@ -124,6 +125,7 @@ Public Class Interpreter
                 End If
                 ReadLine = Reader.ReadLine
             End While
+            Reader.Close()
             Destroot.Name = ObjData
         Else
             FileNotFound = False

@@ -15,11 +15,9 @@ Module LoS
     Private shadowMask(,) As Boolean
 
     '//Determine if Player can see target  
-    Public Function canReach(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Boolean
+    Public Function canReach(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal intZ As Integer) As Boolean
         canReach = True
 
-        ' intZ stays 0, so reach is always tested on layer 0.
-        Dim intZ As Integer = 0 'temporary line
         Dim xDelta As Integer
         Dim yDelta As Integer
         xDelta = Abs(x1 - x2)
@@ -42,9 +40,10 @@ Module LoS
         Dim intTempX As Integer
         Dim intTempY As Integer
         Do
-            ' Int rounds down, and the first sample is the start square itself.
-            intTempX = Int((1 - dblPos) * x1 + dblPos * x2) 'get next checking position  
-            intTempY = Int((1 - dblPos) * y1 + dblPos * y2)
+            ' Fix rounds towards the start square in every direction, so the first sample is the
+            ' start square itself and the target square is never sampled.
+            intTempX = x1 + Fix(dblPos * (x2 - x1)) 'get next checking position  
+            intTempY = y1 + Fix(dblPos * (y2 - y1))
 
             ' Only walls and closed doors stop this test. Hills, locked doors and stairs, which
             ' IsBlocked treats as opaque, do not.
@@ -488,14 +487,14 @@ Module LoS
             ' Zombies are never chosen from this list. The hero is checked afterwards under the
             ' same priority rule.
             For Each Survivor As Hero In m_arrMonster
-                If Survivor.Dead = False Then
+                If Survivor.Dead = False And Survivor.LocZ = intZPos Then
                     intXDelta = Abs(CInt(intXPos - Survivor.LocX))
                     intYDelta = Abs(CInt(intYPos - Survivor.LocY))
 
                     ' Sight is a square, so both deltas must be within intSight.
                     If (intXDelta <= intSight) And (intYDelta <= intSight) Then
 
-                        If canReach(intXPos, intYPos, Survivor.LocX, Survivor.LocY) Then
+                        If canReach(intXPos, intYPos, Survivor.LocX, Survivor.LocY, intZPos) Then
                             If (Survivor.ZombiePriority < ClosestTarget.ZombiePriority) And (Survivor.MonsterRace <> "zombie") Then
                                 ClosestTarget.ZombiePriority = Survivor.ZombiePriority
                                 ClosestTarget.LocX = Survivor.LocX
@@ -510,8 +509,8 @@ Module LoS
 
             intXDelta = Abs(CInt(intXPos - m_Hero.LocX))
             intYDelta = Abs(CInt(intYPos - m_Hero.LocY))
-            If (intXDelta <= intSight) And (intYDelta <= intSight) Then
-                If canReach(intXPos, intYPos, m_Hero.LocX, m_Hero.LocY) Then
+            If (intXDelta <= intSight) And (intYDelta <= intSight) And m_Hero.LocZ = intZPos Then
+                If canReach(intXPos, intYPos, m_Hero.LocX, m_Hero.LocY, intZPos) Then
                     If (m_Hero.ZombiePriority < ClosestTarget.ZombiePriority) Then
                         ClosestTarget.ZombiePriority = m_Hero.ZombiePriority
                         ClosestTarget.LocX = m_Hero.LocX
@@ -535,14 +534,14 @@ Module LoS
             ClosestCorpse.HowMuchEaten = 9999
             Dim eatX As Integer
             Dim eatY As Integer
-            ' Z keeps its default of 0, so only layer 0 is searched.
-            Dim Z As Integer
+            ' Only the monster's own layer is searched.
+            Dim Z As Integer = intZPos
 
             For x = CheckBoundsX(intXPos - intSight) To CheckBoundsX(intXPos + intSight)
                 For y = CheckBoundsY(intYPos - intSight) To CheckBoundsY(intYPos + intSight)
                     If m_arrLevel(x, y, Z).itemcount > 0 Then
                         For Each CheckItem As Item In m_arrLevel(x, y, Z).items
-                            If canReach(intXPos, intYPos, x, y) Then
+                            If canReach(intXPos, intYPos, x, y, Z) Then
                                 If CheckItem.Eaten = False And CheckItem.isCorpse = True And CheckItem.WasMonster <> "zombie" Then
                                     If (CheckItem.HowMuchEaten < ClosestCorpse.HowMuchEaten) And (CheckItem.HowMuchEaten < Levels.EatenLevels.MostlyEaten) Then
                                         ClosestCorpse = CheckItem
@@ -578,13 +577,13 @@ Module LoS
             Dim DoorY As Integer = -1
 
             Dim feller As Boolean = False
-            Dim Z As Integer
+            Dim Z As Integer = intZPos
             ' The first reachable closed door in scan order is taken, lowest x then lowest y,
             ' rather than the nearest one.
             For x = CheckBoundsX(intXPos - intSight) To CheckBoundsX(intXPos + intSight)
                 For y = CheckBoundsY(intYPos - intSight) To CheckBoundsY(intYPos + intSight)
                     If m_arrLevel(x, y, Z).FloorType = SquareType.Door_Closed Then
-                        If canReach(intXPos, intYPos, x, y) Then
+                        If canReach(intXPos, intYPos, x, y, Z) Then
                             DoorX = x
                             DoorY = y
                             feller = True

@@ -79,7 +79,7 @@ Public Module m_Feats
         End Property
 
         Public Sub StartCooldownTimer()
-            Me.intCooldown = Me.intCooldownTimer
+            Me.intCooldownTimer = Me.intCooldown
         End Sub
         Public Function DoCooldownTick() As Boolean
             If intCooldownTimer > 0 Then

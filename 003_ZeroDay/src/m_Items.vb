@@ -594,14 +594,14 @@ Public Module m_Items
         Function dip(ByVal WhatIsBeingDipped As Item) As String Implements iLiquidItem.dip
             Dim MyMessage As String = ""
 
-            If IsPaper = True Then
-                MyMessage = Destroy()
+            If WhatIsBeingDipped.IsPaper = True Then
+                MyMessage = WhatIsBeingDipped.Destroy()
             End If
 
             ' If both flags are set, this assignment replaces the message from Destroy, so only
             ' the rust message is returned.
-            If IsRustable = True Then
-                MyMessage = Rust()
+            If WhatIsBeingDipped.IsRustable = True Then
+                MyMessage = WhatIsBeingDipped.Rust()
             End If
 
             Return MyMessage
@@ -813,10 +813,10 @@ Public Module m_Items
             Me.Name = "wand of magic map"
             Me.Walkover = "twisted wand"
             Me.HasCharges = True
-            ' A fresh Random per wand, dropped right after use. Charges are fixed at creation, and
-            ' HasCharges is set so callers know to read them.
-            Dim oRandom As New Random
-            ' The upper bound of Random.Next is exclusive, so a new wand holds 1 to 7 charges,
+            ' The game's shared RND, so wands made in the same moment differ. Charges are fixed at
+            ' creation, and HasCharges is set so callers know to read them.
+            Dim oRandom As RNGEngine.MersenneTwister = RND
+            ' The upper bound of Next is exclusive, so a new wand holds 1 to 7 charges,
             ' never 0 or 8.
             Me.Charges = oRandom.Next(1, 8)
             oRandom = Nothing
@@ -849,8 +849,9 @@ Public Module m_Items
             Me.Missle = True
             Me.Tool = True
             Me.Weight = 0.1
-            Dim oRandom As New Random
-            ' The roll is parked in Color only for a moment. Random.Next(1, 101) gives 1 to 100,
+            ' The shared RND, so gems made in the same moment differ.
+            Dim oRandom As RNGEngine.MersenneTwister = RND
+            ' The roll is parked in Color only for a moment. Next(1, 101) gives 1 to 100,
             ' and every case below overwrites it with a real colour. The bands give purple 50%,
             ' red 25%, green 15%, blue 8% and white 2%, so a white gem is worth ten purple ones.
             Me.Color = oRandom.Next(1, 101)

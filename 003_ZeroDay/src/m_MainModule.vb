@@ -113,8 +113,8 @@ Module m_MainModule
                     While complete = False
 
                         Select Case strAutoWalkDirection
-                            ' strAutoWalkDirection is a string here, and this range compares it as
-                            ' a number.
+                            ' strAutoWalkDirection is a string here, so the range's bounds are taken
+                            ' as "1" and "9": a digit matches, and a letter or an arrow's name does not.
                             Case 1 To 9
                                 m_Hero.AutoWalk = True
                                 strCommand = EvaluateDirection(CInt(strAutoWalkDirection))

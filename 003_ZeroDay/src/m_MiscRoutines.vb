@@ -22,6 +22,8 @@ Module m_MiscRoutines
     Public Sub DoItemPurge()
 
         Dim q As purgeItem
+        ' Highest index first, so a removal does not shift an item still queued in the same cell.
+        ItemPurgeQueue.Sort(Function(a, b) b.index.CompareTo(a.index))
         For Each q In ItemPurgeQueue
             ' Grid
             m_arrLevel(q.x, q.y, m_Hero.LocZ).items.RemoveAt(q.index)

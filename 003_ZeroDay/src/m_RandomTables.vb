@@ -15,9 +15,9 @@ Module m_RandomTables
     Friend Function GenerateRandomName() As String
         ' The index comes from the module-wide Mersenne Twister, so every name pick advances the
         ' same sequence that the creature rolls use.
-        Dim firstName As String = RandomFirstNames.Item(RND.Next(RandomFirstNames.Count - 1))
-        Dim lastName As String = RandomLastNames.Item(RND.Next(RandomLastNames.Count - 1))
-        Return firstName
+        Dim firstName As String = RandomFirstNames.Item(RND.Next(RandomFirstNames.Count))
+        Dim lastName As String = RandomLastNames.Item(RND.Next(RandomLastNames.Count))
+        Return firstName & " " & lastName
     End Function
 
     ''' <summary>

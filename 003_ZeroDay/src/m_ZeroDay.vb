@@ -144,11 +144,10 @@ Public Module m_ZeroDay
 
   <DebuggerStepThrough()> _
   Public Function GetPronoun(ByVal intGender As Integer) As String
-    ' This is keyed on the raw values 0 and 1 rather than on the Gender enum. Any other value
-    ' gives "it".
+    ' Keyed on the Gender enum: female 1, male 2. Any other value gives "it".
     Select Case intGender
-      Case 0 : Return "she"
-      Case 1 : Return "he"
+      Case Gender.female : Return "she"
+      Case Gender.male : Return "he"
       Case Else : Return "it"
     End Select
   End Function
@@ -735,7 +734,6 @@ Public Module m_ZeroDay
         If Not Equipment.Bracers Is Nothing Then intArmorAC += Equipment.Bracers.acbonus
         If Not Equipment.Boots Is Nothing Then intArmorAC += Equipment.Boots.acbonus
         sReturnAC += intArmorAC
-        sReturnAC += intNaturalArmor
         sReturnAC += AbilityMod(EDexterity)
         Return sReturnAC
       End Get
@@ -1917,7 +1915,7 @@ Public Module m_ZeroDay
     ''' </summary>
     Public Sub New()
       Observed = False
-      Gender = CShort(RND.Next(0, 1))
+      Gender = CShort(RND.Next(1, 3))
       HasHands = True
       HasFeet = True
       Chat = "Apparently it has nothing to say."
@@ -2112,7 +2110,9 @@ Public Module m_ZeroDay
         Strength = monDet.Strength
         EStrength = Strength
         Intelligence = monDet.Intelligence
+        EIntelligence = Intelligence
         Wisdom = monDet.Wisdom
+        EWisdom = Wisdom
         Dexterity = monDet.Dexterity
         EDexterity = Dexterity
         Constitution = monDet.Constitution

@@ -59,23 +59,27 @@ Public Class ArchGen1Tests
     <Fact>
     Public Sub EachMainCorridorDoorLeadsIntoAChildCorridorEndingInADoor()
         ' A door within four rows of the border gets no room for a child corridor, so the floor
-        ' looked at has its main corridor clear of the border.
+        ' looked at has its main corridor clear of the border, and its two doors far enough apart
+        ' that the two child corridors do not meet.
         Dim level As GridCell(,,)
         Dim top As Integer
         Do
             level = BuildFloor()
             top = MainCorridorTop(level)
-        Loop Until top >= 7 And top + 4 <= 44
+        Loop Until top >= 7 And top + 4 <= 44 AndAlso Math.Abs(DoorsIn(level, top)(0) - DoorsIn(level, top + 4)(0)) > 2
 
+        ' Each child corridor runs across to the other wall: down from the upper one (South), up
+        ' from the lower one (North).
         For Each wallY As Integer In {top, top + 4}
             Dim doorX As Integer = DoorsIn(level, wallY)(0)
+            Dim stepY As Integer = If(wallY = top, 1, -1)
             Dim length As Integer = 0
             Do
-                Assert.Equal(CInt(SquareType.Wall), level(doorX - 1, wallY + length, 0).FloorType)
-                Assert.Equal(CInt(SquareType.Wall), level(doorX + 1, wallY + length, 0).FloorType)
+                Assert.Equal(CInt(SquareType.Wall), level(doorX - 1, wallY + length * stepY, 0).FloorType)
+                Assert.Equal(CInt(SquareType.Wall), level(doorX + 1, wallY + length * stepY, 0).FloorType)
                 length += 1
-            Loop Until level(doorX, wallY + length, 0).FloorType = SquareType.Door_Closed
-            Assert.InRange(length, 1, 4)
+            Loop Until level(doorX, wallY + length * stepY, 0).FloorType = SquareType.Door_Closed
+            Assert.Equal(3, length)
         Next
     End Sub
 

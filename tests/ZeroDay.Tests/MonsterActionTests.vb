@@ -51,6 +51,9 @@ Public Class MonsterActionTests
         Dim Zombie As Hero = Put(New ZD_Zombie, 11)
         ' d12 less one, with Constitution 14's +2 twice: a zombie is born alive.
         Assert.InRange(Zombie.CurrentHP, 5, 15)
+        ' Natural armour counts once towards the AC.
+        Zombie.NaturalArmor = 5
+        Assert.Equal(10 + 5 + AbilityMod(Zombie.EDexterity), Zombie.TotalAC)
         Zombie.NaturalArmor = 50
         Assert.Equal("You missed the zombie. ", Attack(m_Hero, Zombie))
 
@@ -70,6 +73,40 @@ Public Class MonsterActionTests
         Assert.Equal("zombie", m_arrLevel(11, 11, 0).items(0).WasMonster)
         Assert.Equal(300, m_Hero.XP)
         Assert.Equal(1, m_Hero.TotalKills)
+    End Sub
+
+    <Fact>
+    Public Sub AZombieThatKillsSetsTheCreaturesBesideTheCorpseEatingIt()
+        StartOnEmptyRow()
+        Dim Victim As Hero = Put(New NPC, 15)
+        Dim Killer As Hero = Put(New ZD_Zombie, 14)
+        Dim Neighbour As Hero = Put(New ZD_Zombie, 16)
+        Victim.CurrentHP = 1
+        For intTry As Integer = 1 To 100
+            If Not Victim.Dead Then Attack(Killer, Victim)
+        Next
+
+        Assert.True(Victim.Dead)
+        Assert.True(Killer.Eating)
+        Assert.True(Neighbour.Eating)
+        Assert.Same(Killer.EatThis, Neighbour.EatThis)
+    End Sub
+
+    <Fact>
+    Public Sub AZombieFindsAClosedDoorOnItsWestAndHeadsForIt()
+        StartOnEmptyRow()
+        Dim Zombie As Hero = Put(New ZD_Zombie, 16)
+        Zombie.Sight = 2
+        For x As Integer = 14 To 18
+            For y As Integer = 9 To 13
+                m_arrLevel(x, y, 0).FloorType = Floor.Stone
+            Next
+        Next
+        m_arrLevel(14, 11, 0).FloorType = SquareType.Door_Closed
+
+        Assert.True(MonsterLOS(0, SearchForDoors:=True))
+        Assert.Equal(14, Zombie.destX)
+        Assert.Equal(11, Zombie.destY)
     End Sub
 
     <Fact>

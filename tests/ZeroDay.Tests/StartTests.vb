@@ -28,6 +28,27 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub AFurnitureSetKnowsItsPiecesByItsOwnSymbolsAndAMissingOneIsAnError()
+        StartGame()
+        Dim strScript As String = IO.Path.GetTempFileName()
+        Dim Chair As Furniture = DataHandler.GetFurnitureFromName("chair")
+        Dim strSymbol As String = Chair.Symbol
+        Try
+            IO.File.WriteAllLines(strScript, {"objectname=corner", "start objects", "c=chair", "x=sofa", "end objects", "start set", "c.", ".c", "end set"})
+            Dim fSet As FurnitureSet = New Interpreter().Compile_FurnitureSet(strScript)
+            Assert.Equal("corner", fSet.Name)
+            Assert.Same(Chair, fSet.GetPieceFromArray(0, 0))
+            Assert.Same(Chair, fSet.GetPieceFromArray(1, 1))
+            Assert.Null(fSet.GetPieceFromArray(1, 0))
+            Assert.False(ErrorHandler.NoErrors)
+        Finally
+            Chair.Symbol = strSymbol
+            ErrorHandler.ClearErrors()
+            IO.File.Delete(strScript)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EnteringABuildingPutsTheHeroOnTheStairsUpOfAPeopledFloor()
         StartGame()
         Assert.False(m_Hero.Overland)

@@ -670,7 +670,7 @@ Public Class FurnitureSet
   ' placed.
   If InsideMap.isFreeSpace(startx, starty, Width, Height) = True Then
    k = 0
-   If m_arrLevel(i, j, k).SpecialFeature = ArchSpecialFeature.arch_effect Or m_arrLevel(i, j, k).SpecialFeature <> ArchSpecialFeature.arch_shop Then
+   If m_arrLevel(startx, starty, k).SpecialFeature = ArchSpecialFeature.arch_effect Or m_arrLevel(startx, starty, k).SpecialFeature <> ArchSpecialFeature.arch_shop Then
     For i = startx To startx + Width
      For j = starty To starty + Height
       ' k stays 0, so every piece goes into third index 0 of m_arrLevel.
