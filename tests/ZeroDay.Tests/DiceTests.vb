@@ -5,10 +5,10 @@ Public Class DiceTests
 
     <Fact>
     Public Sub EachDieRollsFromOneUpToItsTopFace()
-        Dim Dice As New Dictionary(Of Integer, Func(Of Integer)) From {
+        Dim TheDice As New Dictionary(Of Integer, Func(Of Integer)) From {
             {4, AddressOf D4}, {6, AddressOf D6}, {8, AddressOf D8}, {10, AddressOf D10},
             {12, AddressOf D12}, {20, AddressOf D20}, {100, AddressOf D100}}
-        For Each Die As KeyValuePair(Of Integer, Func(Of Integer)) In Dice
+        For Each Die As KeyValuePair(Of Integer, Func(Of Integer)) In TheDice
             Dim Rolls As New List(Of Integer)
             For intRoll As Integer = 1 To 3000
                 Rolls.Add(Die.Value.Invoke())
