@@ -25,7 +25,7 @@ Public Module Crafting
                 ' give 7.
                 NewItem.Damage = Base.Damage + Modifier.Damage
                 NewItem.Symbol = "/"
-                NewItem.Color = RL.DarkGreen
+                NewItem.Color = ConsoleColor.DarkGreen
             Case EndProducts.Barricade
             Case EndProducts.Trap
             Case EndProducts.Drug
@@ -33,7 +33,7 @@ Public Module Crafting
                 NewItem.Name = Base.Name & "-" & Modifier.Name & " cocktail"
                 NewItem.Walkover = "bottle of mixed pills"
                 NewItem.Symbol = "&"
-                NewItem.Color = RL.Blue
+                NewItem.Color = ConsoleColor.Blue
         End Select
         'calculate item quality
         NewItem.Quality = Base.Quality + Bind.Quality + Modifier.Quality

@@ -46,16 +46,16 @@ Public Module ErrorHandler
         Dim X As Integer = 0
         Dim Y As Integer = 0
         Dim msg As String = "Zero Day has encountered one or more errors and cannot continue."
-        WriteAt(X, Y, msg, RL.Red)
+        WriteAt(X, Y, msg, ConsoleColor.Red)
         Y += 2
         ' Each line shows the name, then a colon, then the description two columns later. A name
         ' of 16 characters puts the colon at column 16 and the text at column 18.
         For Each eitem As errorData In Errors
-            WriteAt(X, Y, eitem.eName, RL.Yellow)
+            WriteAt(X, Y, eitem.eName, ConsoleColor.Yellow)
             X += eitem.eName.Length
-            WriteAt(X, Y, ":", RL.Yellow)
+            WriteAt(X, Y, ":", ConsoleColor.Yellow)
             X += 2
-            WriteAt(X, Y, eitem.eDesc, RL.White)
+            WriteAt(X, Y, eitem.eDesc, ConsoleColor.White)
             Y += 1
             X = 0
             ' Each error is also written to the log. The list is not cleared here; ClearErrors
@@ -65,7 +65,7 @@ Public Module ErrorHandler
         WriteToLog("The program was terminated abnormally.")
         Y += 1
         msg = "Press any key to exit."
-        WriteAt(X, Y, msg, RL.Red)
+        WriteAt(X, Y, msg, ConsoleColor.Red)
     End Sub
     Public Sub ClearErrors()
         Errors.Clear()
