@@ -134,7 +134,7 @@ Partial Public Class ArchGen1
         Dim subWidthFrom As Integer
         Dim subWidthTo As Integer
 
-        Dim runsWEST As Boolean
+        Dim runsNorthSouth As Boolean
         Dim w As Integer
         Dim l As Integer
 
@@ -159,7 +159,7 @@ Partial Public Class ArchGen1
                 lengthStep = If(direction = Heading.North, -1, 1)
                 ' For North/South the width axis is x, so cells are indexed (w, l); otherwise the
                 ' axes swap to (l, w).
-                runsWEST = True
+                runsNorthSouth = True
             Case Heading.East, Heading.West
                 If length = -1 Then
                     length = m_MaxWidth - start_x - 1
@@ -183,7 +183,7 @@ Partial Public Class ArchGen1
                 ' Only the two outermost width positions are marked Corridor, so each call draws
                 ' two parallel lines and leaves the cells between them as they were.
                 If (w = FromPoint + PreSubtract) Or (w = FromPoint + PostAdd) Then
-                    If runsWEST Then
+                    If runsNorthSouth Then
                         m_Level(w, l, zu).FloorType = GridCellBase.CellTypes.Corridor
                     Else
                         m_Level(l, w, zu).FloorType = GridCellBase.CellTypes.Corridor
@@ -223,7 +223,7 @@ Partial Public Class ArchGen1
                 ' length.
                 l = mt.Next(ToPoint + 3, ToPoint + PostAddB - 3)
 
-                If runsWEST Then
+                If runsNorthSouth Then
                     door.x = w
                     door.y = l
                     offsetX = 0

@@ -361,13 +361,13 @@ Module Combat
                     Victim.Dead = True
                     Victim.DoCleanDeath = True
 
-                    Dim temp As Item = PlaceCorpse(Victim)
+                    Dim NewCorpse As Item = PlaceCorpse(Victim)
 
                     ' A zombie that kills starts eating the new corpse and sets the monsters in
                     ' the surrounding cells feeding on the same item.
                     If Attacker.MonsterRace = "zombie" Then
                         Attacker.Eating = True
-                        Attacker.EatThis = temp
+                        Attacker.EatThis = NewCorpse
                         For iX = Victim.LocX - 1 To Victim.LocX + 1
                             For iY = Victim.LocY - 1 To Victim.LocY + 1
                                 If m_arrLevel(iX, iY, m_Hero.LocZ).Monster > -1 Then
@@ -376,7 +376,7 @@ Module Combat
                                         ' reused here to hold the neighbouring monster's index.
                                         iAttack = m_arrLevel(iX, iY, m_Hero.LocZ).Monster
                                         m_arrMonster(iAttack).eating = True
-                                        m_arrMonster(iAttack).Eatthis = temp
+                                        m_arrMonster(iAttack).Eatthis = NewCorpse
                                     End If
                                 End If
                             Next

@@ -195,8 +195,7 @@ Public Module DataHandler
                 While STR IsNot Nothing
                     ' One hero per listed file. Load order is kept, and GetMonster relies on it when
                     ' two entries share a race.
-                    Dim mosnter As Hero = new_LoadHero(DataPath & STR)
-                    Monsters.Add(mosnter)
+                    Monsters.Add(new_LoadHero(DataPath & STR))
                     STR = myTextReader.ReadLine
                 End While
             Finally

@@ -26,7 +26,7 @@ Public Class Interpreter
     Public Function Compile_FurnitureSet(ByVal FilePath As String) As FurnitureSet
         ' The final check treats a PieceArray of 4096 cells (64 by 64) as never trimmed by an "end
         ' set" block, so that count is reserved as the error signal.
-        Dim Destroot As New FurnitureSet(63, 63)
+        Dim NewSet As New FurnitureSet(63, 63)
 
         Dim ObjData As String = ""
         Dim Reader As TextReader
@@ -82,11 +82,11 @@ Public Class Interpreter
                         For w = 0 To OldWidth
 
                             For h = 0 To OldHeight
-                                UpdatedArray(w, h) = Destroot.GetPieceFromArray(w, h)
+                                UpdatedArray(w, h) = NewSet.GetPieceFromArray(w, h)
                             Next
                         Next
 
-                        Destroot.PieceArray = CType(UpdatedArray.Clone, Item(,))
+                        NewSet.PieceArray = CType(UpdatedArray.Clone, Item(,))
 
                         FoundSetData = False
                     Else
@@ -97,7 +97,7 @@ Public Class Interpreter
                             Dim TestChar As Char = CurrentLine.Chars(_char)
                             Dim TestString As String = TestChar.ToString.Trim
                             If TestString <> "." Then
-                                Destroot.PlacePiece(SetWidth, SetHeight, DataHandler.GetFurnitureFromSymbol(FurnitureList, TestString))
+                                NewSet.PlacePiece(SetWidth, SetHeight, DataHandler.GetFurnitureFromSymbol(FurnitureList, TestString))
                             End If
                             SetWidth += 1
                         Next
@@ -126,7 +126,7 @@ Public Class Interpreter
                 ReadLine = Reader.ReadLine
             End While
             Reader.Close()
-            Destroot.Name = ObjData
+            NewSet.Name = ObjData
         Else
             FileNotFound = False
         End If
@@ -139,13 +139,13 @@ Public Class Interpreter
             ErrorHandler.AddError(Details, "Scripting Error.", ErrorHandler.ErrorTypes.None)
         ElseIf FoundObjectList Or FoundSetData Then
             ErrorHandler.AddError(Details, "Scripting Error. Make sure all 'start' blocks are terminated correctly.", ErrorHandler.ErrorTypes.None)
-        ElseIf Destroot.PieceArray.Length = 4096 Then
+        ElseIf NewSet.PieceArray.Length = 4096 Then
             ErrorHandler.AddError(Details, "Scripting Error. Set data was not processed correctly.", ErrorHandler.ErrorTypes.None)
         ElseIf FurnitureList.Count = 0 Then
             ErrorHandler.AddError(Details, "Scripting Error. Object data was not processed correctly.", ErrorHandler.ErrorTypes.None)
         End If
 
-        Return Destroot
+        Return NewSet
 
     End Function
 End Class

@@ -191,7 +191,7 @@ Module LoS
         Loop While intStep < bar_length + 1
     End Sub
     '//Sweep the bars of one octant, casting shadows behind blocking squares
-    Private Sub foo_los(ByVal ox As Integer, ByVal oy As Integer, ByVal octant As Integer, Optional ByVal bar_length As Integer = 1, Optional ByVal ForceRefresh As Boolean = False)
+    Private Sub bar_los(ByVal ox As Integer, ByVal oy As Integer, ByVal octant As Integer, Optional ByVal bar_length As Integer = 1, Optional ByVal ForceRefresh As Boolean = False)
         Dim intBarLen As Integer
         Dim blnShadow(bar_length) As Boolean
         Dim blnBlocked As Boolean
@@ -326,7 +326,7 @@ Module LoS
                 create_shadowmask(m_Hero.Sight)
                 For intOctant = 0 To 7
                     straight_los(intHeroX, intHeroY, intOctant, m_Hero.Sight, ForceRefresh)
-                    foo_los(intHeroX, intHeroY, intOctant, m_Hero.Sight, ForceRefresh)
+                    bar_los(intHeroX, intHeroY, intOctant, m_Hero.Sight, ForceRefresh)
                 Next
             End If
             intItem = 0
@@ -576,7 +576,7 @@ Module LoS
             Dim DoorX As Integer = -1
             Dim DoorY As Integer = -1
 
-            Dim feller As Boolean = False
+            Dim blnDoorFound As Boolean = False
             Dim Z As Integer = intZPos
             ' The first reachable closed door in scan order is taken, lowest x then lowest y,
             ' rather than the nearest one.
@@ -586,14 +586,14 @@ Module LoS
                         If canReach(intXPos, intYPos, x, y, Z) Then
                             DoorX = x
                             DoorY = y
-                            feller = True
+                            blnDoorFound = True
                             Exit For
                         End If
                     End If
                 Next
-                If feller = True Then Exit For
+                If blnDoorFound = True Then Exit For
             Next
-            If feller = True Then
+            If blnDoorFound = True Then
 
                 intXDelta = Abs(m_arrMonster(intMID).LocX - DoorX)
                 intYDelta = Abs(m_arrMonster(intMID).LocY - DoorY)

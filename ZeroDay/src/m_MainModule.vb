@@ -8,16 +8,16 @@ Module m_MainModule
         Console.Title = Globals.m_gameName & " " & Globals.m_version.ToString
 
         'Move window to top left and set dimensions
-        Dim hwnd As System.Diagnostics.Process
-        hwnd = System.Diagnostics.Process.GetCurrentProcess
+        Dim thisProcess As System.Diagnostics.Process
+        thisProcess = System.Diagnostics.Process.GetCurrentProcess
 
-        Dim l, w As Integer
-        l = 50
-        w = 50
+        Dim intLeft, intTop As Integer
+        intLeft = 50
+        intTop = 50
 
         ' Win32 MoveWindow takes x, y, width, height in pixels, so the window goes to 50,50 at
         ' 600x1000. The console is then resized to 120 columns by 52 rows.
-        Win32API.MoveWindow(hwnd.MainWindowHandle, l, w, 600, 1000, True)
+        Win32API.MoveWindow(thisProcess.MainWindowHandle, intLeft, intTop, 600, 1000, True)
 
         ' A terminal under Mono cannot be resized from inside; it must already be 120x52.
         Try

@@ -1465,7 +1465,7 @@ Public Module m_ZeroDay
     Private intConMods As Integer
     Private intChaMods As Integer
     Private intLuck As Integer
-    Private htSkills As New ArrayList
+    Private alSkills As New ArrayList
 
     Property StrMods() As Integer
       Get
@@ -1532,10 +1532,10 @@ Public Module m_ZeroDay
 
     Property Skills() As ArrayList
       Get
-        Return htSkills
+        Return alSkills
       End Get
       Set(ByVal Value As ArrayList)
-        htSkills = Value
+        alSkills = Value
       End Set
     End Property
 

@@ -127,9 +127,9 @@ Public Module m_Armor
           Dim intColor As Integer
           ' A new Random is seeded from the clock on each call. Robes built in quick succession
           ' can therefore get the same colour.
-          Dim intChoose As New Random
+          Dim rndChoose As New Random
           ' Next(1, 16) gives 1 to 15, so colour 0 is never picked.
-          intColor = intChoose.Next(1, 16)
+          intColor = rndChoose.Next(1, 16)
           Color = CShort(intColor)
           ' The name depends on Color, so Color must be set before this line.
           Name = GetColor(Color).ToLower & " robe"
