@@ -46,22 +46,21 @@ Module Character
 		' 12 despair. A passed save adds nothing.
 		If DespairDC > 0 Then		'a Will save is only necessary if DC > 0, otherwise, despair chance is insignificant
 
-			Dim gainedDespair As Integer = DespairDC
 			If DoWillSave(Character, DespairDC) Then
 				If Globals.debug_DespairCheckInfo And Character Is Globals.m_Hero Then
 					output &= "success. "
 				End If
 			Else
 				If Globals.debug_DespairCheckInfo And Character Is Globals.m_Hero Then
-					output &= "fail. " & "+" & gainedDespair & " Despair. "
+					output &= "fail. " & "+" & DespairDC & " Despair. "
 				End If
-				Character.Despair += gainedDespair
+				Character.Despair += DespairDC
 			End If
 
 		End If
 
-		Dim currentdespair As Integer = CInt(Character.Despair)
-		Dim olddespair As Integer = CInt(Character.OldDespair)
+		Dim currentdespair As Integer = Character.Despair
+		Dim olddespair As Integer = Character.OldDespair
 
 		If Character Is Globals.m_Hero Then
 			WriteAt(102, 26, "          ", 15, 0, False)
@@ -265,7 +264,6 @@ Module Character
 	End Function
 	Friend Function InfectionProgression(ByRef Character As m_ZeroDay.Hero) As String
 		Dim returnString As String = ""
-		Dim dummy As Integer
 
 		'handling infection
 		If (Character.MonsterRace = "human") Or (Character Is Globals.m_Hero) Then
@@ -274,11 +272,10 @@ Module Character
 				Character.InfectionLevel += Globals.InfectionSpeed_Alive
 
 				'if infected, increase infection
-				dummy = Character.InfectionLevel
 				' The lower levels are matched with equality, so HP loss and the message happen
 				' only on the turn the level lands exactly on that value. A level that steps past
 				' a value skips it. From Deadly upward every turn costs 2 HP.
-				Select Case dummy
+				Select Case Character.InfectionLevel
 					Case Is = Levels.InfectionLevels.Negligible
 						returnString = "Your wounds ache. "
 						Character.CurrentHP -= 2
@@ -401,8 +398,6 @@ Module Character
 			If Character.Sleeping And Character.SleepDuration > 0 Then
 				WriteAt(61, 22, "Sleeping", 15, 0, False)
 			End If
-		Else
-			Dim bugfix As Race = Character.HeroRace
 		End If
 		Character = Nothing
 		Return strMessage

@@ -299,7 +299,7 @@ Public Module DataHandler
         xmlWriter.WriteString(FurnitureItem.Name)
         xmlWriter.WriteEndElement()
         xmlWriter.WriteStartElement("colour")
-        xmlWriter.WriteString(CStr(CInt(FurnitureItem.Color)))
+        xmlWriter.WriteString(CStr(FurnitureItem.Color))
         xmlWriter.WriteEndElement()
         xmlWriter.WriteStartElement("symbol")
         xmlWriter.WriteString(FurnitureItem.Symbol)

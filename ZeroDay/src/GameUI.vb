@@ -89,8 +89,8 @@ Module GameUI
     Friend Sub DisplayValues()
         Dim ColNum As Integer = 108
         WriteAt(ColNum, 3, Globals.m_Hero.Name, 15, 0, False)
-        WriteAt(ColNum + 1, 4, m_ZeroDay.GetClass(CInt(Globals.m_Hero.HeroClass)), 15, 0, False)
-        WriteAt(ColNum, 5, m_ZeroDay.GetRace(CInt(Globals.m_Hero.HeroRace)), 15, 0, False)
+        WriteAt(ColNum + 1, 4, m_ZeroDay.GetClass(Globals.m_Hero.HeroClass), 15, 0, False)
+        WriteAt(ColNum, 5, m_ZeroDay.GetRace(Globals.m_Hero.HeroRace), 15, 0, False)
 
         ' Effective scores are compared with base ones: equal uses colour 15, a buff colour 10, a
         ' penalty colour 12. The trailing blank clears a second digit when the value shrinks.

@@ -488,8 +488,8 @@ Module LoS
             ' same priority rule.
             For Each Survivor As Hero In m_arrMonster
                 If Survivor.Dead = False And Survivor.LocZ = intZPos Then
-                    intXDelta = Abs(CInt(intXPos - Survivor.LocX))
-                    intYDelta = Abs(CInt(intYPos - Survivor.LocY))
+                    intXDelta = Abs(intXPos - Survivor.LocX)
+                    intYDelta = Abs(intYPos - Survivor.LocY)
 
                     ' Sight is a square, so both deltas must be within intSight.
                     If (intXDelta <= intSight) And (intYDelta <= intSight) Then
@@ -507,8 +507,8 @@ Module LoS
                 End If
             Next
 
-            intXDelta = Abs(CInt(intXPos - m_Hero.LocX))
-            intYDelta = Abs(CInt(intYPos - m_Hero.LocY))
+            intXDelta = Abs(intXPos - m_Hero.LocX)
+            intYDelta = Abs(intYPos - m_Hero.LocY)
             If (intXDelta <= intSight) And (intYDelta <= intSight) And m_Hero.LocZ = intZPos Then
                 If canReach(intXPos, intYPos, m_Hero.LocX, m_Hero.LocY, intZPos) Then
                     If (m_Hero.ZombiePriority < ClosestTarget.ZombiePriority) Then
@@ -602,7 +602,7 @@ Module LoS
                 ' Either way the call returns True.
                 If (intXDelta <= 1) And (intYDelta <= 1) Then
                     'this monster is not intelligent enough to open doors; they only see them as obstacles.
-                    Dim temp As String = MonsterMovement.BashDoor(DoorX, DoorY, Z)
+                    MonsterMovement.BashDoor(DoorX, DoorY, Z)
                 Else
                     m_arrMonster(intMID).destX = DoorX
                     m_arrMonster(intMID).desty = DoorY

@@ -815,11 +815,9 @@ Public Module m_Items
             Me.HasCharges = True
             ' The game's shared RND, so wands made in the same moment differ. Charges are fixed at
             ' creation, and HasCharges is set so callers know to read them.
-            Dim oRandom As RNGEngine.MersenneTwister = RND
             ' The upper bound of Next is exclusive, so a new wand holds 1 to 7 charges,
             ' never 0 or 8.
-            Me.Charges = oRandom.Next(1, 8)
-            oRandom = Nothing
+            Me.Charges = RND.Next(1, 8)
         End Sub
     End Class
 
@@ -850,11 +848,10 @@ Public Module m_Items
             Me.Tool = True
             Me.Weight = 0.1
             ' The shared RND, so gems made in the same moment differ.
-            Dim oRandom As RNGEngine.MersenneTwister = RND
             ' The roll is parked in Color only for a moment. Next(1, 101) gives 1 to 100,
             ' and every case below overwrites it with a real colour. The bands give purple 50%,
             ' red 25%, green 15%, blue 8% and white 2%, so a white gem is worth ten purple ones.
-            Me.Color = oRandom.Next(1, 101)
+            Me.Color = RND.Next(1, 101)
             ' The cases cover 1 to 100 with no gaps, so Walkover and MarketValue are always set
             ' before Name copies Walkover below.
             Select Case Me.Color

@@ -555,7 +555,7 @@ SkipToNextTurn:
                 ' Only cells seen before but not in view now are redrawn from memory. Cells in
                 ' view are drawn by the LOS routines.
                 If m_arrLevel(tmpX, tmpY, intZ).Observed And Not m_arrLevel(tmpX, tmpY, intZ).InLoS Then
-                    InsideMap.FixFloor(CShort(tmpX), CShort(tmpY), CShort(intZ), True)
+                    InsideMap.FixFloor(tmpX, tmpY, intZ, True)
                 End If
             Next
         Next
@@ -583,7 +583,6 @@ SkipToNextTurn:
 
         Dim intCell As Integer
         Dim strMessage As String = ""
-        Dim alist As ArrayList
         Dim schar As String
 
 
@@ -672,7 +671,6 @@ SkipToNextTurn:
                                     End Select
 
 
-                                    alist = m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).items
                                     strMessage = CStr(strMessage & (m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).items(0).walkover & " here. "))
                                 End If
                             Else

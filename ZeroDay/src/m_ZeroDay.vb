@@ -1547,13 +1547,11 @@ Public Module m_ZeroDay
     ''' </summary>
     Public ReadOnly Property DescribeSelf(Optional ByVal upcap As Boolean = False, Optional ByVal your As Boolean = False) As String
       Get
-        Dim bolPossessive As Boolean = True
         Dim strMonsterName As String = ""
         If Me Is Globals.m_Hero Then
           Select Case your
             Case False : strMonsterName = "you"
-            ' bolPossessive is always True, so this case is taken whenever your is True.
-            Case bolPossessive : strMonsterName = "your"
+            Case True : strMonsterName = "your"
           End Select
         Else
           strMonsterName = "the " & strRace
