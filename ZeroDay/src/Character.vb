@@ -486,12 +486,12 @@ Module Character
 
 	End Function
 	''' <summary>
-	''' Only classes 50 and 51 get a bonus; every other class gets 0. CInt rounds halves to even, so
+	''' Only Cop and Priest get a bonus; every other class gets 0. CInt rounds halves to even, so
 	''' 6 levels give 4.5 and then 4, and 5 levels give 3.75 and then 4.
 	''' </summary>
 	Private Function BaseAtkBonus(ByVal heroClass As Integer) As Integer
 		Select Case heroClass
-			Case Is = 50, 51
+			Case Is = PCClass.Cop, PCClass.Priest
 				Return CInt(Globals.m_Hero.TotalLevels * 0.75)
 		End Select
 	End Function

@@ -45,7 +45,7 @@ Module InsideMap
                 Case Else
                     strSymbol = " " : intColor = ConsoleColor.Black
             End Select
-            If .TrapType <> 0 And .TrapDiscovered Then
+            If .TrapType <> TrapType.None And .TrapDiscovered Then
                 strSymbol = "^" : intColor = ConsoleColor.Magenta
             End If
         End With

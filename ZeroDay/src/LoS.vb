@@ -170,9 +170,9 @@ Module LoS
                     End If
                 End If
             Else
-                ' Only squares with Illumination 1 that were already observed and still flagged
+                ' Only squares lit by Torch that were already observed and still flagged
                 ' InLoS are redrawn as out of sight. Squares never observed are left untouched.
-                If m_arrLevel(x, y, m_Hero.LocZ).Illumination = 1 Then
+                If m_arrLevel(x, y, m_Hero.LocZ).Illumination = IlluminationStrength.Torch Then
                     If Not m_arrLevel(x, y, m_Hero.LocZ).Observed Then
                     ElseIf m_arrLevel(x, y, m_Hero.LocZ).InLoS Then
                         FixFloor(x, y, m_Hero.LocZ, True)
@@ -280,7 +280,7 @@ Module LoS
                         End If
                     End If
                 Else
-                    If m_arrLevel(x, y, m_Hero.LocZ).Illumination = 1 Then
+                    If m_arrLevel(x, y, m_Hero.LocZ).Illumination = IlluminationStrength.Torch Then
                         If Not m_arrLevel(x, y, m_Hero.LocZ).Observed Then
                         ElseIf m_arrLevel(x, y, m_Hero.LocZ).InLoS Then
                             FixFloor(x, y, m_Hero.LocZ, True)

@@ -44,18 +44,18 @@ Public Module Zombies
         End Select
 
         ' Speed only rises here. Example: deterioration 2500 gives +2 and CurrentHP at 60% of
-        ' HP gives +1, so SpeedMod 3 replaces a speed of 1 and the zombie turns &H4.
+        ' HP gives +1, so SpeedMod 3 replaces a speed of 1 and the zombie turns Maroon.
         If SpeedMod > Zombie.Speed Then
             Zombie.Speed = SpeedMod
         End If
 
         Select Case Zombie.Speed
             Case 0, 1 'Slow!
-                Zombie.Color = &HD
+                Zombie.Color = ColorList.Magenta
             Case 2 ' Average.
-                Zombie.Color = &HC
+                Zombie.Color = ColorList.Red
             Case Else 'Fast.
-                Zombie.Color = &H4
+                Zombie.Color = ColorList.Maroon
         End Select
 
     End Sub

@@ -454,7 +454,7 @@ Public Module m_Items
             MyBase.New()
             ' Every Food subclass inherits this Type, apple and bread included. So Type cannot
             ' tell a corpse from other food; the isCorpse flag set by Corpse does that.
-            Me.Type = 21 'corpse
+            Me.Type = ItemType.Food 'corpse
             Me.IsBreakable = False
             Me.Tool = False
             Me.Missle = True
@@ -516,7 +516,7 @@ Public Module m_Items
     <Serializable()> Class Tool : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 4
+            Me.Type = ItemType.Tool
             Me.IsBreakable = True
             Me.Tool = True
             Me.Missle = False
@@ -569,7 +569,7 @@ Public Module m_Items
 
         Sub New()
             MyBase.New()
-            Me.Type = 1
+            Me.Type = ItemType.Potion
             Me.Symbol = "!"
             Me.IsBreakable = True
             Me.Missle = True
@@ -582,7 +582,7 @@ Public Module m_Items
         Sub New()
             MyBase.New()
             Me.Color = 9 'blue
-            Me.PType = 4
+            Me.PType = PotionType.Water
             Me.Message = "ahh... cool refreshing water."
             Me.Walkover = "blue potion"
             Me.Name = "water"
@@ -617,7 +617,7 @@ Public Module m_Items
         Sub New()
             MyBase.New()
             Me.Color = 15 'white
-            Me.PType = 1
+            Me.PType = PotionType.Healing
             Me.Message = "glug glug... you feel better."
             Me.Walkover = "white potion"
             Me.Name = "potion of healing"
@@ -630,7 +630,7 @@ Public Module m_Items
             Me.Color = 15 'white
             ' PType is what separates this from extra healing. Both use colour 15 and the "white
             ' potion" walkover, so the two look alike until identified by other means.
-            Me.PType = 2
+            Me.PType = PotionType.ExtraHealing
             Me.Message = "glug glug... you feel much better."
             Me.Walkover = "white potion"
             Me.Name = "potion of extra healing"
@@ -641,7 +641,7 @@ Public Module m_Items
         Sub New()
             MyBase.New()
             Me.Color = 10 'bright green
-            Me.PType = 3
+            Me.PType = PotionType.Poison
             Me.Message = "urk... Poison! You throw up."
             Me.Walkover = "green potion"
             Me.Name = "poison"
@@ -651,7 +651,7 @@ Public Module m_Items
     <Serializable()> Class Amulet : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 10
+            Me.Type = ItemType.Neck
             Me.Symbol = "'"
             Me.IsBreakable = False
             Me.Missle = False
@@ -667,7 +667,7 @@ Public Module m_Items
             Me.Color = 7 'iron color
             Me.Walkover = "iron amulet"
             Me.Name = "amulet of strength"
-            Me.StatAffected = 1
+            Me.StatAffected = PCStats.strength
             Me.StatBonus = 2
         End Sub
     End Class
@@ -686,7 +686,7 @@ Public Module m_Items
     <Serializable()> MustInherit Class Ring : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 13
+            Me.Type = ItemType.Ring
             Me.Symbol = "="
             Me.Weight = 0.5
             ' Ring is MustInherit, so these defaults only appear through concrete rings such as
@@ -736,7 +736,7 @@ Public Module m_Items
     <Serializable()> Class Scroll : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 2
+            Me.Type = ItemType.Scroll
             Me.Symbol = "~"
             Me.Flammable = True
             Me.Weight = 0.1
@@ -774,7 +774,7 @@ Public Module m_Items
     <Serializable()> Class Girdle : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 11
+            Me.Type = ItemType.Girdle
             Me.Symbol = "["
             Me.IsBreakable = False
             Me.Missle = False
@@ -797,7 +797,7 @@ Public Module m_Items
     <Serializable()> Class wand : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 19
+            Me.Type = ItemType.Wand
             Me.Symbol = "/"
             Me.Color = 11 'bright cyan
             Me.IsBreakable = True
@@ -824,7 +824,7 @@ Public Module m_Items
     <Serializable()> Class Gold : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 3
+            Me.Type = ItemType.Gold
             Me.Symbol = "$"
             Me.Color = 14 'YELLOW
             Me.IsBreakable = False
@@ -841,7 +841,7 @@ Public Module m_Items
     <Serializable()> Class Gem : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 20
+            Me.Type = ItemType.Gem
             Me.Symbol = "*"
             Me.IsBreakable = True
             Me.Missle = True
@@ -894,7 +894,7 @@ Public Module m_Items
 
         Sub New()
             MyBase.New()
-            Me.Type = 51
+            Me.Type = ItemType.Drug
         End Sub
 
         Public Function Dose() As Boolean
@@ -926,7 +926,7 @@ Public Module m_Items
     <Serializable()> Class Component : Inherits Item
         Sub New()
             MyBase.New()
-            Me.Type = 50
+            Me.Type = ItemType.Component
             Me.IsBreakable = True
             Me.Tool = True
             Me.Missle = False
@@ -938,7 +938,7 @@ Public Module m_Items
             MyBase.New()
             ' Component uses the same Type 50, so Type alone does not separate furniture from
             ' components. IsFurniture marks the difference, as Chair and Table show.
-            Me.Type = 50
+            Me.Type = ItemType.Component
         End Sub
     End Class
 

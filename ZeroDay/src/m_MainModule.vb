@@ -21,8 +21,8 @@ Module m_MainModule
 
         ' A terminal under Mono cannot be resized from inside; it must already be 120x52.
         Try
-            Console.WindowHeight = 52
-            Console.WindowWidth = 120
+            Console.WindowHeight = Globals.WindowHeight
+            Console.WindowWidth = Globals.WindowWidth
         Catch ex As NotSupportedException
         End Try
 
@@ -649,7 +649,7 @@ SkipToNextTurn:
                         Case 1
                             ' In darkness only a generic message is given, so the item is not
                             ' named.
-                            If m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).Illumination > 0 Then
+                            If m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).Illumination > IlluminationStrength.Dark Then
                                 ' A walkover name ending in "s" is treated as plural. For example,
                                 ' "boots" gives "There are boots here."
                                 If Right(CStr(m_arrLevel(m_Hero.LocX, m_Hero.LocY, m_Hero.LocZ).items(0).walkover), 1) = "s" Then

@@ -1976,8 +1976,7 @@ Public Module m_ZeroDay
       Greeting = "Thank God, you're not one of them!"
       MonsterRace = "human"
       Character = "H"
-      ' 3 is Aquamarine in ColorList.
-      Color = 3
+      Color = ColorList.Aquamarine
       ZombiePriority = 1
       HasHands = True
       Passive = True
@@ -2136,12 +2135,12 @@ Public Module m_ZeroDay
         ZombieSpeeds(10) = 2
         ZombieSpeeds(11) = 2
         Speed = ZombieSpeeds(Dice.D10 + 1)
-        ' The colour marks the zombie's pace. Speeds 0 and 1 show as 13 (Magenta), 2 as 12
-        ' (Red), and any other value as 4 (Maroon).
+        ' The colour marks the zombie's pace. Speeds 0 and 1 show as Magenta, 2 as Red, and any
+        ' other value as Maroon.
         Select Case Speed
-          Case 0, 1 : Color = 13
-          Case 2 : Color = 12
-          Case Else : Color = 4
+          Case 0, 1 : Color = ColorList.Magenta
+          Case 2 : Color = ColorList.Red
+          Case Else : Color = ColorList.Maroon
         End Select
 
         Chat = monDet.Chat

@@ -110,7 +110,7 @@ Public Module m_Armor
       ''' these defaults. Pieces that set nothing keep Type 5, Color 7 and the "[" symbol.
       ''' </summary>
       Public Sub New()
-          Type = 5
+          Type = ItemType.Armor
           Color = 7
           Symbol = "["
           IsBreakable = False
@@ -299,7 +299,7 @@ Public Module m_Armor
   Public Class Helmet : Inherits Armor
       Public Sub New()
           ' Subclasses that do not set ACBonus keep this 1.
-          Type = 7
+          Type = ItemType.Helmet
           ACBonus = 1
       End Sub
   End Class
@@ -386,7 +386,7 @@ Public Module m_Armor
   Public Class Boots : Inherits Armor
       Public Sub New()
           ' Boots that do not set ACBonus keep this 1.
-          Type = 8
+          Type = ItemType.Boots
           ACBonus = 1
       End Sub
   End Class
@@ -434,7 +434,7 @@ Public Module m_Armor
   <Serializable()> _
   Public Class Bracers : Inherits Armor
       Public Sub New()
-          Type = 15
+          Type = ItemType.Bracers
           ACBonus = 1
       End Sub
   End Class
@@ -458,7 +458,7 @@ Public Module m_Armor
           Walkover = "leather bracers"
           ACBonus = 0
           ' StatAffected and StatBonus are only set on this piece in this module.
-          StatAffected = 1
+          StatAffected = PCStats.strength
           StatBonus = 2
           Weight = 2
       End Sub
@@ -467,7 +467,7 @@ Public Module m_Armor
   <Serializable()> _
   Public Class Gloves : Inherits Armor
       Public Sub New()
-          Type = 14
+          Type = ItemType.Gloves
           ' LeatherGauntlets keeps this weight. The other gloves replace it.
           Weight = 0.2
       End Sub
@@ -505,7 +505,7 @@ Public Module m_Armor
   <Serializable()> _
   Public Class Cloak : Inherits Armor
       Public Sub New()
-          Type = 12
+          Type = ItemType.Cloak
           IsBreakable = False
           Missle = False
           Weight = 2
@@ -535,7 +535,7 @@ Public Module m_Armor
   <Serializable()> _
   Public MustInherit Class Shield : Inherits Armor
       Public Sub New()
-          Type = 9
+          Type = ItemType.Shield
       End Sub
   End Class
 
